@@ -1,8 +1,8 @@
-Imports RenleTro
-Imports RenleTro.Logger
-Imports RenleTro.Utility
-Imports RenleTro.RFID.TagSys
-Imports MellelioCommon
+Imports NorthernApex
+Imports NorthernApex.Logger
+Imports NorthernApex.Utility
+Imports NorthernApex.RFID.TagSys
+Imports NapexCommon
 
 ''' <summary>
 ''' Routes tag events from whichever reader is set by Reader_Type, reads and writes tag data, saves
@@ -81,9 +81,9 @@ Public Class SystemManager
     Public Sub ms002Ctrl_StatusChange(ByVal Sender As S002Controller, ByVal Status As S002Controller.ReaderTask)
     End Sub
 
-    Public Sub mL400Ctrl_RFIDTagsRead(ByVal sender As Armory.L400Controller, ByVal TagList As System.Collections.Generic.List(Of RenleTro.RFID.TagSys.L400.TagEvent))
+    Public Sub mL400Ctrl_RFIDTagsRead(ByVal sender As Armory.L400Controller, ByVal TagList As System.Collections.Generic.List(Of NorthernApex.RFID.TagSys.L400.TagEvent))
         Try
-            For Each X As RenleTro.RFID.TagSys.L400.TagEvent In TagList
+            For Each X As NorthernApex.RFID.TagSys.L400.TagEvent In TagList
                 ' The tag bytes are reversed before conversion, so on little-endian Windows the
                 ' first byte of TagData becomes the most significant byte of the ID.
                 ProcessTagRead(BitConverter.ToUInt64(ArrayEx.GetInReverse(X.TagData), 0))

@@ -1,10 +1,10 @@
-Imports RenleTro
-Imports MellelioCommon
-Imports RenleTro.Logger
-Imports RenleTro.RFID
-Imports RenleTro.RFID.TagSys
-Imports RenleTro.RFID.TagSys.L400
-Imports RenleTro.RFID.TagSys.S002
+Imports NorthernApex
+Imports NapexCommon
+Imports NorthernApex.Logger
+Imports NorthernApex.RFID
+Imports NorthernApex.RFID.TagSys
+Imports NorthernApex.RFID.TagSys.L400
+Imports NorthernApex.RFID.TagSys.S002
 
 ''' <summary>
 ''' Registers a new tagged asset or edits an existing one, and writes the saved record back to the

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.IO
-Imports MellelioCommon
+Imports NapexCommon
 
 
 Public Class frmInventorySummary

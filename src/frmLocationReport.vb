@@ -30,7 +30,7 @@ Public Class frmLocationReport
             Dim AllLocations As List(Of String)
             AllLocations = Globals.SysMgr.DBMgr.GetAllLocations
 
-            For Each Loc In AllLocations
+            For Each Loc As String In AllLocations
                 ' Blank locations are not offered in the list.
                 If Loc <> "" Then
                     cboLocations.Items.Add(Loc)

@@ -153,7 +153,7 @@ Public Class frmReadTag
             End If
             UpdateL400State(Status)
         Catch ex As Exception
-            LogMsg(NapexCommon.Logger.LogLevel.WARN, "frmMain: Exception in mL400Ctrl_StatusChange")
+            LogMsg(NorthernApex.Logger.LogLevel.WARN, "frmMain: Exception in mL400Ctrl_StatusChange")
         End Try
     End Sub
     ' S002 Status Handling (changes of status code)
@@ -196,7 +196,7 @@ Public Class frmReadTag
             FlashRFIDScanning(True)
         End If
     End Sub
-    Public Sub mS002ctrl_StatusChange(ByVal Sender As S002Controller, ByVal Status As S002.S002Control.ReaderTask)
+    Public Sub mS002ctrl_StatusChange(ByVal Sender As S002Controller, ByVal Status As S002Controller.ReaderTask)
         Try
             If Me.InvokeRequired Then
                 ' Marshal to the GUI thread

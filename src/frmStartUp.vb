@@ -1,7 +1,7 @@
 Imports OpenNETCF.Net
 Imports System.ComponentModel
-Imports MellelioCommon
-Imports RenleTro
+Imports NapexCommon
+Imports NorthernApex
 Imports Microsoft.VisualBasic
 
 Public Class frmStartUp
@@ -323,7 +323,7 @@ Public Class frmStartUp
                     Exit Sub
                 End If
 
-                Dim xmlDoc As Xml.XmlDocument = MellelioCommon.Utilities.setupXMLDocument
+                Dim xmlDoc As Xml.XmlDocument = NapexCommon.Utilities.setupXMLDocument
                 Dim pNode As Xml.XmlElement = xmlDoc.CreateElement("Qualifications")
                 For Each eq As QualificationDefinition In QualList
                     Dim aNode As Xml.XmlNode = xmlDoc.CreateElement("Qualification")
@@ -352,7 +352,7 @@ Public Class frmStartUp
 
             Try
 
-                Dim xmlDoc As Xml.XmlDocument = MellelioCommon.Utilities.setupXMLDocument
+                Dim xmlDoc As Xml.XmlDocument = NapexCommon.Utilities.setupXMLDocument
                 Dim pNode As Xml.XmlElement = xmlDoc.CreateElement("Employees")
                 Dim aNode As Xml.XmlNode = Nothing
                 For Each eq As EmployeeRecord In EmpList
@@ -408,7 +408,7 @@ Public Class frmStartUp
 
             Try
 
-                Dim xmlDoc As Xml.XmlDocument = MellelioCommon.Utilities.setupXMLDocument
+                Dim xmlDoc As Xml.XmlDocument = NapexCommon.Utilities.setupXMLDocument
                 Dim pNode As Xml.XmlElement = xmlDoc.CreateElement("Assets")
                 For Each eq As AssetRecord In AssetList
                     Dim aNode As Xml.XmlElement = xmlDoc.CreateElement("Asset")
@@ -510,7 +510,7 @@ Public Class frmStartUp
                 Exit Sub
             End Try
         Catch ex As Exception
-            MsgBox("Error synchronizing handheld:  " & MellelioCommon.Utilities.getFullErrorMessage(ex))
+            MsgBox("Error synchronizing handheld:  " & NapexCommon.Utilities.getFullErrorMessage(ex))
         End Try
 
     End Sub

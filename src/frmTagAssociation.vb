@@ -1,5 +1,5 @@
-Imports RenleTro
-Imports RenleTro.Logger
+Imports NorthernApex
+Imports NorthernApex.Logger
 
 ''' <summary>
 ''' Maintenance screen with one tab for assets and one for employees; the selected row is published

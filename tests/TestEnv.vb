@@ -1,0 +1,25 @@
+' Shared set-up for the tests: a fresh working folder (the current folder) holding the main
+' database made by the stubs' MakeMainDatabase from the program's CreateTable scripts, the
+' settings pointed at it and at a mobile file in the folder, and a SystemManager as the start
+' makes one after log-in.
+Public Module TestEnv
+    Public Const MainConnection As String = "Data Source=dbserver\SqlExpress;Initial Catalog=Armory;Persist Security Info=True;User ID=armory;Password=x"
+
+    Public Function NewWorkFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "armory-test-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Directory.SetCurrentDirectory(folder)
+        MakeMainDatabase.MainDatabase.Create(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Resources.resx"), MainConnection)
+        Armory.My.Settings.SQLConnectionString = MainConnection
+        Armory.My.Settings.SQLCEFileLocation = Path.Combine(folder, "ArmoryDBCE.sdf")
+        Armory.My.Settings.ReaderType = "S002"
+        Armory.My.Settings.S002ComPort = "Com2"
+        Globals.WORKING_DISCONNECTED = False
+        If Globals.DBTables.Count = 0 Then
+            Globals.DBTables.AddRange(New String() {"AssetQualXRef", "Assets", "AssetTypes", "EmployeeQualXRef", "Employees", "InventoryDetail", "InventoryMaster", "Locations", "Qualifications", "TagAssociation", "Users", "ActionLog"})
+        End If
+        Globals.UserSec = New UserSecurity(MainConnection, DataAccess.enumDBType.SQLServer)
+        Globals.SysMgr = New SystemManager
+        Return folder
+    End Function
+End Module
