@@ -88,23 +88,21 @@ Public Class DBManager
     End Function
 
     ''' <summary>
-    ''' MobileRecordsToTransfer queries this instance's DA and returns True at the first table
-    ''' holding an untransferred row. It uses "&lt;&gt; 1", which in SQL excludes rows where
-    ''' RowTransferred is NULL. GetDirtyRowsFromSQLCE counts those rows as dirty. On an exception it
-    ''' logs and returns False.
+    ''' MobileRecordsToTransfer reads the mobile file through GetDirtyRowsFromSQLCE and returns True
+    ''' at the first table holding an untransferred row (RowTransferred NULL or 0). Without a mobile
+    ''' file it returns False. On an exception it logs and returns False.
     ''' </summary>
     Public Function MobileRecordsToTransfer() As Boolean
 
-        Dim sSQL As String = ""
         Dim Result As Boolean = False
 
         Try
 
+            If Not File.Exists(My.Settings.SQLCEFileLocation) Then Return False
             For Each s As String In DBTables
-                sSQL = "Select * from " + s + " Where RowTransferred <> 1"
-                oDS = DA.ExecuteQuery(sSQL)
-                If oDS IsNot Nothing Then
-                    If oDS.Tables(0).Rows.Count > 0 Then
+                Dim rows As DataRowCollection = GetDirtyRowsFromSQLCE(s)
+                If rows IsNot Nothing Then
+                    If rows.Count > 0 Then
                         Return True
                     End If
                 End If
@@ -136,7 +134,6 @@ Public Class DBManager
         If CreateNewDB = True Then
             Try
                 If File.Exists(My.Settings.SQLCEFileLocation) Then
-                    ' This check runs against this instance's DA, not the mobile file.
                     If MobileRecordsToTransfer() Then
                         If MsgBox("There are records to transfer back to the main database.  You must do that before creating the mobile database.  Would you like to transfer records? " + vbCrLf + "(If you choose now, the data will be lost", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                             Me.SyncMobileToMainDB()
@@ -293,7 +290,7 @@ Public Class DBManager
                             ' This trims the ", " left after the last column: "Set A = 'x',
                             ' RowTransferred = 1, " becomes "Set A = 'x', RowTransferred = 1".
                             sSQL = sSQL.Substring(0, sSQL.Length - 2)
-                            sSQL = sSQL & " Where TagID = '" & SqlText(dr("TagID").ToString) & "'"
+                            sSQL = sSQL & " Where UserID = '" & SqlText(dr("UserID").ToString) & "'"
                             DB.DA.ExecuteNonQuery(sSQL)
 
                         Else
@@ -581,12 +578,14 @@ Public Class DBManager
 
     ''' <summary>
     ''' SyncMobileToMainDB sends dirty mobile rows table by table, then offers to replay the
-    ''' deletions recorded in DeletedMobily. DeletedMobily is read, and its deletes are run, through
-    ''' this instance's DA.
+    ''' deletions recorded in DeletedMobily. DeletedMobily is read from the mobile file, and its
+    ''' deletes are run in the main database named by My.Settings.SQLConnectionString.
     ''' </summary>
     Public Function SyncMobileToMainDB() As Boolean
 
         Dim cmdText As String
+        Dim ceDB As New DBManager("Data Source=" & My.Settings.SQLCEFileLocation & ";", True)
+        Dim DB As New DBManager(My.Settings.SQLConnectionString)
 
         Dim RecordCount As Integer
         Dim rows As DataRowCollection = Nothing
@@ -613,7 +612,7 @@ Public Class DBManager
             Next
 
             'now delete items that were deleted offline
-            Dim ds As DataSet = DA.ExecuteQuery("Select * from DeletedMobily")
+            Dim ds As DataSet = ceDB.DA.ExecuteQuery("Select * from DeletedMobily")
 
             If ds IsNot Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
                 If MsgBox("There are items that were deleted while in mobile mode.  Would you like to delete them in the main database?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
@@ -632,10 +631,10 @@ Public Class DBManager
                                 sSQL = "Delete from AssetQualXRef Where AssetID = '" & SqlText(dr("ItemID").ToString) & "'"
                         End Select
 
-                        If DA.ExecuteNonQuery(sSQL) <> -1 Then AppLogger.LogMsg(LogLevel.WARN, "Error deleting item from mobile deletions")
+                        If DB.DA.ExecuteNonQuery(sSQL) = -1 Then AppLogger.LogMsg(LogLevel.WARN, "Error deleting item from mobile deletions")
                     Next
 
-                    If DA.ExecuteNonQuery("Delete from DeletedMobily") <> -1 Then MsgBox("Items where not deleted from the mobile flag table.")
+                    If ceDB.DA.ExecuteNonQuery("Delete from DeletedMobily") = -1 Then MsgBox("Items where not deleted from the mobile flag table.")
                 Else
                     ' Answering No keeps the DeletedMobily rows, so the same prompt comes back on
                     ' the next sync.
@@ -1215,18 +1214,20 @@ Public Class DBManager
 
     ''' <summary>
     ''' Qualification links go first. The AssetQualXRef deletion is recorded even when no links
-    ''' existed. It returns True only when exactly one asset row was removed and recorded.
+    ''' existed. The asset itself is recorded by its TagID, which the replay in SyncMobileToMainDB
+    ''' matches. It returns True only when exactly one asset row was removed and recorded.
     ''' </summary>
     Public Function DeleteAssetByID(ByVal AssetID As Integer) As Boolean
 
         Try
+            Dim AssRec As AssetRecord = GetAllAssets().Find(Function(a) a.AssetID = AssetID)
             'remove associated qualifications
             DA.ExecuteNonQuery("Delete from AssetQualXRef where assetid = " & AssetID)
             AddToDeletedMobilyTable("AssetQualXRef", AssetID)
 
             'remove asset record
             If DA.ExecuteNonQuery("Delete from Assets Where _ID = " & AssetID) = 1 Then
-                If AddToDeletedMobilyTable("Assets", AssetID) Then Return True
+                If AddToDeletedMobilyTable("Assets", AssRec.TagID) Then Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "Globals: Exception in DBManager.DeleteAssetById: {0}", Utilities.getFullErrorMessage(ex))

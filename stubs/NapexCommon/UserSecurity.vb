@@ -87,7 +87,7 @@ Public Class UserSecurity
                 {"@UserID", U.UserID}, {"@Password", hash}, {"@FirstName", U.FirstName},
                 {"@LastName", U.LastName}, {"@IsAdmin", If(U.IsAdmin, 1, 0)}, {"@TagID", U.TagID}}
             ' A row made in the mobile file is marked for the sync (0); one made in the main
-            ' database is left NULL, which the main database's "RowTransferred <> 1" check skips.
+            ' database is left NULL.
             p.Add("@RowTransferred", If(mCompact, CObj(0), DBNull.Value))
             Dim n As Integer = mDA.ExecuteNonQuery(
                 "INSERT INTO Users (UserID, Password, FirstName, LastName, IsAdmin, PasswordExpired, TagID, RowTransferred) " &
