@@ -643,6 +643,7 @@ Public Class DBManager
             End If
 
             MsgBox("All data collected while working disconnected has been transferred to the main database.  " & RecordCount.ToString & " records updated.")
+            Return True
 
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.WARN, "Error in Sync Routine:  " + Utilities.getFullErrorMessage(ex))
