@@ -32,7 +32,7 @@ Public Class frmInventorySummary
 
             'initialize for database work
             DBM = New DBManager
-            DA = New DataAccess(DataAccess.enumDBType.SqlServerCe, My.Settings.SQLConnectionString)
+            DA = New DataAccess(DataAccess.enumDBType.SQLDatabase, My.Settings.SQLConnectionString)
             'begin processing asset file
             'read all assets
 
