@@ -1705,11 +1705,20 @@ Public Class DBManager
     Public Function GetOverDueCheckOuts() As List(Of AssetRecord)
 
         Dim SQLCMD As String = ""
+        Dim result As New List(Of AssetRecord)
 
         Try
-            SQLCMD = "Select * from Assets Where DateOut"
+            ' DateOut is text in the current culture's format, so it is compared after AssetRecord
+            ' has read it.
+            SQLCMD = "Select * from Assets Where DateOut <> '' AND Disposition = 'O'"
+            oDS = DA.ExecuteQuery(SQLCMD)
+            For Each dr As DataRow In oDS.Tables(0).Rows
+                Dim AssRec As New AssetRecord(dr)
+                If AssRec.DateCHeckedOut < Today Then result.Add(AssRec)
+            Next
+            Return result
         Catch ex As Exception
-
+            AppLogger.LogMsgUncond(LogLevel.WARN, "Error getting overdue check outs:  {0}", Utilities.getFullErrorMessage(ex))
         End Try
 
     End Function
