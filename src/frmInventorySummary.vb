@@ -157,7 +157,12 @@ Public Class frmInventorySummary
     End Function
 
     Private Sub PrintToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrintToolStripMenuItem.Click
-        WB.Print()
+        Try
+            ' Mono's WebBrowser has no Print; without this catch the error closes the program.
+            WB.Print()
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
     End Sub
 End Class
 

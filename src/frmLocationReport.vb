@@ -160,7 +160,12 @@ Public Class frmLocationReport
     End Sub
 
     Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
-        WB.Print()
+        Try
+            ' Mono's WebBrowser has no Print; without this catch the error closes the program.
+            WB.Print()
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
     End Sub
 
     Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
