@@ -487,7 +487,7 @@ Public Class frmStartUp
                     If LoadNewQualifications(NewQualsFileName) Then
                         ' The suffix has 17 digits, running from year down to milliseconds, so
                         ' backups from repeated syncs get different names.
-                        System.IO.File.Move(NewQualsFileName, DeskTopDirectory & "Backup\" & "NewUserQuals_" & Format(Now, "yyyyMMddHHmmssfff") & ".XML")
+                        System.IO.File.Move(NewQualsFileName, DeskTopDirectory & "BackUp\" & "NewUserQuals_" & Format(Now, "yyyyMMddHHmmssfff") & ".XML")
                     End If
                 End If
 
