@@ -529,8 +529,8 @@ Public Class frmStartUp
     ''' <summary>
     ''' The first child node of the document is read as the root. Each of its children is one asset,
     ''' and each field element inside it is matched by name without regard to case. Names not in the
-    ''' list below are ignored, and fields that are missing keep the default values of a new
-    ''' AssetRecord.
+    ''' list below are ignored, and fields that are missing keep the stored asset's values (those of a
+    ''' new AssetRecord for an unknown AssetID), so the update keeps who holds the asset.
     ''' </summary>
     Public Function LoadAssetUpdates(ByVal FileName As String) As Boolean
         Dim xmlDoc As New Xml.XmlDocument
@@ -555,6 +555,7 @@ Public Class frmStartUp
                             ' InnerText is converted implicitly. A value that does not convert
                             ' throws, which stops the remaining assets and makes the function
                             ' return False.
+                            CurrentAssetRec = If(SysMgr.DBMgr.GetAllAssets.Find(Function(a) a.AssetID = CInt(crNode.InnerText)), CurrentAssetRec)
                             CurrentAssetRec.AssetID = crNode.InnerText
                         Case "CLEANINGDATE"
                             CurrentAssetRec.CleaningDate = crNode.InnerText
