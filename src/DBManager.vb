@@ -1051,7 +1051,7 @@ Public Class DBManager
             If AssRec.TagID IsNot Nothing AndAlso AssRec.TagID <> "" Then cmdText &= "TagID = '{1}', "
             If AssRec.SerialNumber IsNot Nothing AndAlso AssRec.SerialNumber <> "" Then cmdText &= "SerialNumber = '{2}', "
             If AssRec.Disposition IsNot Nothing AndAlso AssRec.Disposition <> "" Then cmdText &= "Disposition = '{3}', "
-            If AssRec.LastUser IsNot Nothing AndAlso AssRec.LastUser.FullName <> "" Then cmdText &= "LastUser = '{4}', "
+            If AssRec.LastUser IsNot Nothing AndAlso AssRec.LastUser.LastName <> "" Then cmdText &= "LastUser = '{4}', "
             If IsDate(AssRec.DateCheckedIn) AndAlso AssRec.DateCheckedIn > baseDate Then cmdText &= "DateIn = '{5}', "
             If IsDate(AssRec.DateCHeckedOut) AndAlso AssRec.DateCHeckedOut > basedate Then cmdText &= "DateOut = '{6}', "
             If AssRec.CurrentUser IsNot Nothing AndAlso AssRec.CurrentUser.FullName <> "" Then cmdText &= "CurrentUser = '{7}', "
@@ -1577,7 +1577,7 @@ Public Class DBManager
                 Next
             Next
             ' This point is reached when the employee holds none of the asset's qualifications.
-            ' Reason is not set.
+            Reason = "Employee does not hold a qualification required for this asset"
             Return False
         Catch ex As Exception
             AppLogger.LogMsgUncond(LogLevel.WARN, "Error checking if if employee is qualified for asset:  {0}", Utilities.getFullErrorMessage(ex))

@@ -149,9 +149,9 @@ Public Class EmployeeRecord
             ' The list is created before the query, so a failed lookup leaves it empty rather
             ' than Nothing.
             Me.Qualifications = New List(Of UserQualification)
-            ' Qualifications are looked up by EmployeeId, not by the _ID database key; a
-            ' non-numeric EmployeeId throws at CInt.
-            Dim cmd As String = "SELECT EmployeeQualXREF.QualID, EmployeeQualXREF.DateQualified, EmployeeQualXREF.ExpirationDate, EmployeeQualXREF.SerialNumber, Qualifications.QualDescription, EmployeeQualXREF.EmployeeID FROM EmployeeQualXREF INNER JOIN Qualifications ON EmployeeQualXREF.QualID = Qualifications.QualID WHERE(EmployeeQualXREF.EmployeeID = " & CInt(EmployeeId) & ")"
+            ' EmployeeQualXREF.EmployeeID holds the _ID database key, as SaveEmployeeQualifications
+            ' writes it.
+            Dim cmd As String = "SELECT EmployeeQualXREF.QualID, EmployeeQualXREF.DateQualified, EmployeeQualXREF.ExpirationDate, EmployeeQualXREF.SerialNumber, Qualifications.QualDescription, EmployeeQualXREF.EmployeeID FROM EmployeeQualXREF INNER JOIN Qualifications ON EmployeeQualXREF.QualID = Qualifications.QualID WHERE(EmployeeQualXREF.EmployeeID = " & DB_ID & ")"
             Dim ds As DataSet = oDA.ExecuteQuery(cmd)
             For Each row As DataRow In ds.Tables(0).Rows
                 Me.Qualifications.Add(New UserQualification(row))
