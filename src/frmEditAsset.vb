@@ -58,6 +58,7 @@ Public Class frmEditAsset
     Private Sub frmEditAsset_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not booIsClosing Then
             booIsClosing = True
+            RemoveHandler SysMgr.TagRead, AddressOf sysmgr_HandleTagRead
             ' Shuts down whichever reader StartUpSystem chose from My.Settings.ReaderType.
             Select Case SysMgr.Reader_Type
                 Case SystemManager.ReaderType.L400
