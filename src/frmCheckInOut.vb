@@ -16,8 +16,8 @@ Public Class frmCheckInOut
     Private mScanFlashColors() As Color = New Color() {Color.LimeGreen, Color.LightGreen}
     Private CurrentEmployee As EmployeeRecord
     ''' <summary>
-    ''' Asset tags already handled for the current employee. The reader reports every tag in its
-    ''' field on each pass, so an asset left on it would otherwise go out and in again.
+    ''' Tags already handled for the current employee. The reader reports every tag in its field on
+    ''' each pass, so an asset left on it would otherwise go out and in again.
     ''' </summary>
     Private HandledTags As New List(Of String)
 
@@ -200,6 +200,7 @@ Public Class frmCheckInOut
 
             AssRec = SysMgr.DBMgr.GetAssetByTagID(TagString)
             If AssRec Is Nothing Then
+                HandledTags.Add(TagString)
                 Me.lblStatusMessage.Text = "Unknown tag " & TagString
             ElseIf CurrentEmployee Is Nothing Then
                 Me.lblStatusMessage.Text = "Read the employee badge first"
