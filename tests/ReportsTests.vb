@@ -119,6 +119,7 @@ Public Class ReportsTests
         Assert.Equal(3, Directory.GetFiles("HandHeld").Length)
         Assert.Equal(#1/5/2027#, SysMgr.DBMgr.GetAllEmployeeQualifications(1)(0).ExpirationDate)
         Assert.Equal(#2/3/2026#, SysMgr.DBMgr.GetAllAssets(4).CleaningDate)
+        Assert.Equal("Jane", SysMgr.DBMgr.GetAllAssets(4).CurrentUser.FirstName)
         Assert.Equal(2, Directory.GetFiles(DeskTopDirectory & "BackUp").Length)
     End Sub
 
