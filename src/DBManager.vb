@@ -894,8 +894,8 @@ Public Class DBManager
 
             If EmployeeRec.Supervisor = True Then supervisor = 1
 
-            Dim cmdText As String = "INSERT INTO Employees ( LastName, FirstName, TagID, EmployeeID, Shift, FireArmsInstructor, Supervisor ) VALUES ( {0}, {1}, {2}, {3}, {4}, {5}, {6} )"
-            Dim q As String = String.Format(cmdtext, StringToInsertValue(EmployeeRec.LastName, 50, False), StringToInsertValue(EmployeeRec.FirstName, 50, False), StringToInsertValue(EmployeeRec.TagID, 16, True), StringToInsertValue(EmployeeRec.EmployeeId, 50, True), StringToInsertValue(EmployeeRec.Shift, 50, True), StringToInsertValue(EmployeeRec.FirearmsInstructor, 5, True), supervisor)
+            Dim cmdText As String = "INSERT INTO Employees ( LastName, FirstName, TagID, EmployeeID, Shift, FireArmsInstructor, Supervisor, HandGunSerialNumber ) VALUES ( {0}, {1}, {2}, {3}, {4}, {5}, {6}, {7} )"
+            Dim q As String = String.Format(cmdtext, StringToInsertValue(EmployeeRec.LastName, 50, False), StringToInsertValue(EmployeeRec.FirstName, 50, False), StringToInsertValue(EmployeeRec.TagID, 16, True), StringToInsertValue(EmployeeRec.EmployeeId, 50, True), StringToInsertValue(EmployeeRec.Shift, 50, True), StringToInsertValue(EmployeeRec.FirearmsInstructor, 5, True), supervisor, StringToInsertValue(EmployeeRec.HandGunSerialNumber, 50, True))
             Return (DA.ExecuteNonQuery(q) = 1)
 
         Catch ex As Exception
@@ -1190,22 +1190,29 @@ Public Class DBManager
     End Function
 
     ''' <summary>
-    ''' Qualification links are removed before the employee row.
+    ''' EmployeeeId is the employee's _ID (DB_ID). Qualification links are removed before the
+    ''' employee row. The deletions are recorded as the sync replays them: the links by this ID,
+    ''' the employee by its TagID. It returns True only when the row was removed and recorded.
     ''' </summary>
     Public Function DeleteEmployeeById(ByVal EmployeeeId As String) As Boolean
 
         Dim SSql As String
+        Dim TagID As String = ""
 
         Try
+            For Each Emp As EmployeeRecord In GetAllEmployees()
+                If Emp.DB_ID.ToString = EmployeeeId Then TagID = Emp.TagID
+            Next
+
             'remove associated qualifications
             DA.ExecuteNonQuery("Delete from EmployeeQualXRef Where EmployeeID = '" & SqlText(EmployeeeId) & "'")
-            AddToDeletedMobilyTable("EmployeeQualXRef", GetLastEmployeeIDAdded)
+            AddToDeletedMobilyTable("EmployeeQualXRef", EmployeeeId)
 
             'remove employee record
-            SSql = String.Format("DELETE FROM Employees WHERE employeeid = '{0}'", SqlText(EmployeeeId))
+            SSql = String.Format("DELETE FROM Employees WHERE _ID = '{0}'", SqlText(EmployeeeId))
 
             If DA.ExecuteNonQuery(SSql) = 1 Then
-                AddToDeletedMobilyTable("Employees", EmployeeeId)
+                If AddToDeletedMobilyTable("Employees", TagID) Then Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "Globals: Exception in DBManager.DeleteEmployeeById: {0}", Utilities.getFullErrorMessage(ex))
