@@ -416,6 +416,7 @@ Public Class frmReadTag
         ' Closing is already in progress.
         If booIsClosing = True Then Return
         booIsClosing = True
+        RemoveHandler Globals.SysMgr.TagRead, AddressOf sysmgr_HandleTagRead
 
         ' Shut down the rfid reader        
         Select Case Globals.SysMgr.Reader_Type
