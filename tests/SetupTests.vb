@@ -71,4 +71,12 @@ Public Class SetupTests
         Assert.True(SysMgr.DBMgr.BackUpDatabase(Path.Combine(folder, "Armory.bak")))
         Assert.True(File.Exists(Path.Combine(folder, "Armory.bak")))
     End Sub
+
+    <Fact>
+    Public Sub CheckReaderFindsOnlyAPortWithAReader()
+        TestEnv.NewWorkFolder()
+        Directory.CreateDirectory("Com2")
+        Assert.True(S002Controller.DetectReader("Com2"))
+        Assert.False(S002Controller.DetectReader("Com9"))
+    End Sub
 End Class
