@@ -1605,7 +1605,7 @@ Public Class DBManager
     ''' DateToInsertValue returns the formatted date already wrapped in single quotes, ready for a
     ''' VALUES list.
     ''' </summary>
-    Public Function DateToInsertValue(ByVal DateVal As DateTime, Optional ByVal DateFmt As String = "MM/dd/yyy hh:mm:ss") As String
+    Public Function DateToInsertValue(ByVal DateVal As DateTime, Optional ByVal DateFmt As String = "MM/dd/yyy HH:mm:ss") As String
 
         Return "'" & DateVal.ToString(DateFmt) & "'"
 

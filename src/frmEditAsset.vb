@@ -58,6 +58,7 @@ Public Class frmEditAsset
     Private Sub frmEditAsset_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not booIsClosing Then
             booIsClosing = True
+            RemoveHandler SysMgr.TagRead, AddressOf sysmgr_HandleTagRead
             ' Shuts down whichever reader StartUpSystem chose from My.Settings.ReaderType.
             Select Case SysMgr.Reader_Type
                 Case SystemManager.ReaderType.L400
@@ -373,9 +374,9 @@ Public Class frmEditAsset
             End If
 
             ' Repeated reads of the same tag only update the message. They do not reload the
-            ' fields or overwrite the user's edits.
+            ' fields or overwrite the user's edits. A tag in use keeps its "already in use" message.
             If TagString = LastTagID Then
-                Me.lblStatusMessage.Text = "Duplicate Tag"
+                If Not SysMgr.DBMgr.AssetExists(TagString) Then Me.lblStatusMessage.Text = "Duplicate Tag"
                 Exit Sub
             Else
                 LastTagID = TagString
@@ -416,11 +417,11 @@ Public Class frmEditAsset
                         strDescription = "Tag serial number (" & TagRecord.SerialNumber & ") does not match database serial number " & FoundRecord.SerialNumber & Chr(13) & Chr(10)
                     End If
 
-                    If TagRecord.CleaningDate <> FoundRecord.CleaningDate Then
+                    If TagRecord.CleaningDate <> FoundRecord.CleaningDate.Date Then
                         strDescription = strDescription & "Tag cleaning date (" & TagRecord.CleaningDate.ToShortDateString & ") does not match database cleaning date " & FoundRecord.CleaningDate.ToShortDateString & Chr(13) & Chr(10)
                     End If
 
-                    If TagRecord.TestFireDate <> FoundRecord.TestFireDate Then
+                    If TagRecord.TestFireDate <> FoundRecord.TestFireDate.Date Then
                         strDescription = strDescription & "Tag Test Fire Date (" & TagRecord.TestFireDate & ") does not match database Test Fire date of " & FoundRecord.TestFireDate.ToShortDateString
                     End If
 

@@ -352,19 +352,20 @@ Public Class frmReadTag
                         DbRecordText &= "      Qual Expires  " & qual.ExpirationDate.ToShortDateString & vbCrLf
                     Next
                 End If
-                ' Only the employee ID and handgun serial number are compared.
+                ' Only the employee ID and handgun serial number are compared; the serial only
+                ' when the badge carries one.
                 If (worker IsNot Nothing) And (webWorkerRecord IsNot Nothing) Then
                     If worker.EmployeeId <> webWorkerRecord.EmployeeId Then
                         ComparisonText &= "Employee ID from Database (" & worker.EmployeeId & ") does not match what is on the employee badge:  " & webWorkerRecord.EmployeeId & vbCrLf
                     End If
-                    If worker.HandGunSerialNumber <> webWorkerRecord.HandGunSerialNumber Then
+                    If webWorkerRecord.HandGunSerialNumber <> "" AndAlso worker.HandGunSerialNumber <> webWorkerRecord.HandGunSerialNumber Then
                         ComparisonText &= "Handgun Serial Number from database (" & worker.HandGunSerialNumber & ") does not match what is on the employee badge:  " & webWorkerRecord.HandGunSerialNumber & vbCrLf
                     End If
                 End If
             End If
 
             Me.rtbTag.Text = TagDescription
-            Me.rtbDB.Text = DbRecordText
+            Me.rtbDB.Text = DbRecordText & ComparisonText
 
         Catch ex2 As Exception
             ' Any exception here leaves both text boxes showing the previous tag.
@@ -416,6 +417,7 @@ Public Class frmReadTag
         ' Closing is already in progress.
         If booIsClosing = True Then Return
         booIsClosing = True
+        RemoveHandler Globals.SysMgr.TagRead, AddressOf sysmgr_HandleTagRead
 
         ' Shut down the rfid reader        
         Select Case Globals.SysMgr.Reader_Type
