@@ -154,9 +154,9 @@ Public Class SystemManager
                         AssRec = New AssetRecord(ReadString, TagID.ToString("X16"))
                     End If
                 Case ReaderType.L400
-                    If Me.L400Ctrl.L400Comm.ISO15693ReadMultipleBlocks(CByte(Offset), CByte(16), tBuff, BitConverter.GetBytes(TagID)) Then
+                    If Me.L400Ctrl.L400Comm.ISO15693ReadMultipleBlocks(CByte(Offset), CByte(16), tBuff, ArrayEx.GetInReverse(BitConverter.GetBytes(TagID))) Then
                         ReadString = OB.GetString(tBuff)
-                        AssRec = New AssetRecord(ReadString)
+                        AssRec = New AssetRecord(ReadString, TagID.ToString("X16"))
                     End If
             End Select
 
@@ -181,7 +181,7 @@ Public Class SystemManager
                         EmpRec = New EmployeeRecord(ReadString)
                     End If
                 Case ReaderType.L400
-                    If mL400Comm.ISO15693ReadMultipleBlocks(CByte(0), CByte(28), tBuff, Nothing) Then
+                    If mL400Comm.ISO15693ReadMultipleBlocks(CByte(0), CByte(28), tBuff, ArrayEx.GetInReverse(BitConverter.GetBytes(TagID))) Then
                         ReadString = OB.GetString(tBuff)
                         EmpRec = New EmployeeRecord(ReadString)
                     End If
@@ -218,7 +218,7 @@ Public Class SystemManager
                     ' The L400 read needs RF on, so it is switched on only if it is currently off.
                     mL400Comm.RFIsOn(Status)
                     If Not Status Then mL400Comm.TurnRFOn()
-                    If mL400Comm.ISO15693ReadMultipleBlocks(Offset, CByte(28), tBuff, Nothing) Then
+                    If mL400Comm.ISO15693ReadMultipleBlocks(Offset, CByte(28), tBuff, ArrayEx.GetInReverse(BitConverter.GetBytes(TagID))) Then
                         ReadString = OB.GetString(tBuff)
                         Return ReadString
                     Else
@@ -395,9 +395,11 @@ Public Class SystemManager
                     End If
                 End If
             Case ReaderType.L400
-                ' The L400 path only starts auto scanning and returns 0. IDs then arrive through
-                ' the TagRead event.
-                Me.L400Ctrl.AutoScanning = True
+                Dim Events As List(Of L400.TagEvent) = Nothing
+                ' As with the S002, an ID is returned only when exactly one tag is in the field.
+                If mL400Comm.Inventory(Events) AndAlso Events.Count = 1 Then
+                    Return BitConverter.ToUInt64(ArrayEx.GetInReverse(Events(0).TagData), 0)
+                End If
 
         End Select
 
