@@ -55,6 +55,7 @@ Public Class AssetsTests
             Assert.False(f.dtpCleaningDate.Enabled)
             f.lvQualifications.Items(0).Checked = True
             f.btnSave.PerformClick()
+            f.Close()
         End Using
         Dim rec As AssetRecord = SysMgr.DBMgr.GetAssetByTagID(Tag1)
         Assert.Equal("B-7", rec.SerialNumber)
@@ -91,6 +92,7 @@ Public Class AssetsTests
             Assert.Equal("R-1", f.txtSerialNumber.Text)
             f.txtSerialNumber.Text = "R-2"
             f.btnSave.PerformClick()
+            f.Close()
         End Using
         Assert.Equal("R-2", SysMgr.DBMgr.GetAssetByTagID(Tag1).SerialNumber)
         Assert.StartsWith("R-2" & Chr(3), TagText("Com2", Tag1))

@@ -52,6 +52,7 @@ Public Class CheckoutTests
             f.cboLocation.SelectedItem = "Range"
             Read(Badge, Rifle, Rifle)
             Assert.Equal(1, f.lvAssets.Items.Count)
+            f.Close()
         End Using
         Dim a As AssetRecord = SysMgr.DBMgr.GetAssetByTagID(Rifle)
         Assert.Equal("O", a.Disposition)
@@ -68,6 +69,7 @@ Public Class CheckoutTests
             Read(Badge, Rifle)
             Assert.Equal(0, f.lvAssets.Items.Count)
             Assert.Contains("checked in", f.lblStatusMessage.Text)
+            f.Close()
         End Using
         a = SysMgr.DBMgr.GetAssetByTagID(Rifle)
         Assert.Equal("I", a.Disposition)
@@ -89,6 +91,7 @@ Public Class CheckoutTests
             Assert.Contains("NOT checked out:  Employee does not hold", f.lblStatusMessage.Text)
             Read(Radio)
             Assert.Equal(1, f.lvAssets.Items.Count)
+            f.Close()
         End Using
         Assert.Equal("I", SysMgr.DBMgr.GetAssetByTagID(Pistol).Disposition)
         Assert.Equal("I", SysMgr.DBMgr.GetAssetByTagID(Shotgun).Disposition)
@@ -111,6 +114,7 @@ Public Class CheckoutTests
             Loop
             Assert.Equal("Unknown", f.lvTags.Items("E0040100000000FF").SubItems(1).Text)
             f.btnSave.PerformClick()
+            f.Close()
         End Using
         Dim master As DataTable = SysMgr.DBMgr.DA.ExecuteQuery("Select InventoryID, InventoriedBy From InventoryMaster").Tables(0)
         Assert.Equal(1, master.Rows.Count)

@@ -44,6 +44,7 @@ Public Class EmployeeTests
             f.chkFirearmsInstructor.Checked = True
             f.lvQualifications.Items(0).Checked = True
             f.btnSave.PerformClick()
+            f.Close()
         End Using
 
         Dim Emp As EmployeeRecord = SysMgr.DBMgr.GetEmployeeByTagID("E0040100000B0001")
@@ -66,6 +67,7 @@ Public Class EmployeeTests
             WaitFor(Function() SysMgr.S002Ctrl.IsConnected)
             f.txtLastName.Text = "Smith"
             f.btnSave.PerformClick()
+            f.Close()
         End Using
 
         Assert.Equal(1, SysMgr.DBMgr.GetAllEmployees.Count)
