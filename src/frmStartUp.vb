@@ -82,7 +82,12 @@ Public Class frmStartUp
     End Sub
 
     Private Sub btnReports_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReports.Click
-
+        ' The three reports of the links below the button, offered under it.
+        Dim mnuReports As New ContextMenuStrip
+        mnuReports.Items.Add(llCurrentInventory.Text, Nothing, Sub() llCurrentInventory_LinkClicked(sender, Nothing))
+        mnuReports.Items.Add(LinkLabel1.Text, Nothing, Sub() LinkLabel1_LinkClicked(sender, Nothing))
+        mnuReports.Items.Add(llLocationReport.Text, Nothing, Sub() llLocationReport_LinkClicked(sender, Nothing))
+        mnuReports.Show(btnReports, 0, btnReports.Height)
     End Sub
 
     Private Sub frmStartUp_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -475,12 +480,11 @@ Public Class frmStartUp
                         mAsyncManager.DeleteFileFromHandHeld(s)
                     End If
                 Next
+                'Need to Make sure that the correct directory by the name of "BackUp" exists and add it if not
+                If Not System.IO.Directory.Exists(DeskTopDirectory & "BackUp") Then
+                    System.IO.Directory.CreateDirectory(DeskTopDirectory & "BackUp")
+                End If
                 If System.IO.File.Exists(NewQualsFileName) Then
-                    'Need to Make sure that the correct directory by the name of "BackUp" exists and add it if not
-                    If Not System.IO.Directory.Exists(DeskTopDirectory & "BackUp") Then
-                        System.IO.Directory.CreateDirectory(DeskTopDirectory & "BackUp")
-                    End If
-
                     ' The file is moved to BackUp only after a successful load.
                     ' LoadNewQualifications rethrows on error, so a failed file stays in place and
                     ' is loaded again on the next sync.

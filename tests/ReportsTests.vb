@@ -92,7 +92,7 @@ Public Class ReportsTests
         ' shadow copy, so the desktop folder is pointed at the program's folder here.
         Globals.DeskTopDirectory = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "\"
         If Directory.Exists(DeskTopDirectory & "BackUp") Then Directory.Delete(DeskTopDirectory & "BackUp", True)
-        For Each s As String In New String() {"AllQualifications.XML", "AllEmployees.XML", "AllAssets.XML"}
+        For Each s As String In New String() {"AllQualifications.XML", "AllEmployees.XML", "AllAssets.XML", "AssetUpdates.XML"}
             File.Delete(DeskTopDirectory & s)
         Next
         Using f As New frmStartUp
@@ -121,6 +121,19 @@ Public Class ReportsTests
         Assert.Equal(#2/3/2026#, SysMgr.DBMgr.GetAllAssets(4).CleaningDate)
         Assert.Equal("Jane", SysMgr.DBMgr.GetAllAssets(4).CurrentUser.FirstName)
         Assert.Equal(2, Directory.GetFiles(DeskTopDirectory & "BackUp").Length)
+    End Sub
+
+    <Fact>
+    Public Sub SyncHandHeldWithOnlyAssetUpdatesMovesThemIntoBackUp()
+        MakeAssets()
+        Directory.CreateDirectory("HandHeld")
+        File.WriteAllText("HandHeld/AssetUpdates.XML", "<AssetUpdates><Asset><AssetID>5</AssetID><CleaningDate>" & #2/3/2026# & "</CleaningDate></Asset></AssetUpdates>")
+
+        SynchHandheld()
+
+        Assert.Equal(#2/3/2026#, SysMgr.DBMgr.GetAllAssets(4).CleaningDate)
+        Assert.False(File.Exists(DeskTopDirectory & "AssetUpdates.XML"))
+        Assert.Single(Directory.GetFiles(DeskTopDirectory & "BackUp"))
     End Sub
 
     <Fact>
