@@ -107,9 +107,10 @@ Public Class SystemManager
     Public Function SaveEmployee(ByVal EmpRec As EmployeeRecord, ByRef MessageBack As String) As Boolean
         Try
 
-            If DBMgr.EmployeeExists(EmpRec.TagID) Then
-                ' "Tag In Use" is reported whenever the tag already exists, even when the update
-                ' then succeeds.
+            ' An employee read from the database (DB_ID set) is updated by its _ID, even with a new
+            ' badge. "Tag In Use" is reported whenever this path is taken, even when the update
+            ' then succeeds.
+            If EmpRec.DB_ID <> 0 OrElse DBMgr.EmployeeExists(EmpRec.TagID) Then
                 MessageBack = "Tag In Use"
                 If DBMgr.UpdateEmployee(EmpRec) Then
                     Return True
@@ -284,7 +285,8 @@ Public Class SystemManager
                     End If
 
                     If L400Ctrl.L400Comm.TurnRFOn Then
-                        If (L400Ctrl.L400Comm.ISO15693WriteTagBuffer(0, Blocks, bArray, WriteOptionFlag, TIDarray)) Then
+                        ' "E005" tags are written from block 3, where the reads start, as WriteTagBuffer does.
+                        If (L400Ctrl.L400Comm.ISO15693WriteTagBuffer(If(TID.StartsWith("E005"), 3, 0), Blocks, bArray, WriteOptionFlag, TIDarray)) Then
                             Return True
                         End If
                     End If

@@ -243,8 +243,9 @@ Public Class frmDuplicateBadge
             TagString = TagID.ToString("X16")
             If TagID < 1 Then Exit Sub
 
+            ' A tag in use keeps its "already in use" message.
             If TagString = LastTagID Then
-                Me.lblStatusMessage.Text = "Duplicate Tag"
+                If Not (SysMgr.DBMgr.EmployeeExists(TagString) Or SysMgr.DBMgr.AssetExists(TagString)) Then Me.lblStatusMessage.Text = "Duplicate Tag"
                 Exit Sub
             Else
                 LastTagID = TagString

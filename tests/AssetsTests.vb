@@ -188,6 +188,11 @@ Public Class AssetsTests
             Dim back As AssetRecord = SysMgr.ReadAssetTag(ID)
             Assert.Equal("L-1", back.SerialNumber)
             Assert.Equal(Today, back.CleaningDate)
+            ' An E005 tag is written from block 3, where its reads start.
+            Dim E005 As ULong = Convert.ToUInt64("E005010000000005", 16)
+            PutTag("127.0.0.1", E005.ToString("X16"), "")
+            Assert.True(SysMgr.WriteTagData(rec.TagString, 4, E005, False))
+            Assert.Equal("L-1", SysMgr.ReadAssetTag(E005).SerialNumber)
         Finally
             SysMgr.L400Ctrl.Shutdown()
         End Try

@@ -75,6 +75,46 @@ Public Class EmployeeTests
     End Sub
 
     <Fact>
+    Public Sub EditWithNewBadgeMovesTheEmployeeRowAndQualificationsToIt()
+        TestEnv.NewWorkFolder()
+        Directory.CreateDirectory("Com2")
+        File.WriteAllBytes(Path.Combine("Com2", "E0040100000B0005"), New Byte() {})
+        SysMgr.DBMgr.SaveQualificationDefinition(New QualificationDefinition With {.Description = "Handgun"})
+        Dim Emp As EmployeeRecord = AddEmployee("E0040100000B0006")
+        SysMgr.DBMgr.SaveEmployeeQualification(Emp.DB_ID, 1, Today, Today, "")
+
+        Using f As New frmEditEmployee(Emp)
+            f.Show()
+            GetType(frmEditEmployee).GetMethod("llStartReader_LinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, New Object() {Nothing, Nothing})
+            WaitFor(Function() f.lblTagID.Text = "E0040100000B0005")
+            f.btnSave.PerformClick()
+            f.Close()
+        End Using
+
+        Assert.Equal(1, SysMgr.DBMgr.GetAllEmployees.Count)
+        Emp = SysMgr.DBMgr.GetEmployeeByTagID("E0040100000B0005")
+        Assert.Equal(1, SysMgr.DBMgr.GetAllEmployeeQualifications(Emp.DB_ID).Count)
+        Assert.Equal(Emp.TagString, Badge("E0040100000B0005"))
+    End Sub
+
+    <Fact>
+    Public Sub NewEmployeeKeepsRefusingABadgeInUse()
+        TestEnv.NewWorkFolder()
+        Directory.CreateDirectory("Com2")
+        File.WriteAllBytes(Path.Combine("Com2", "E0040100000B0007"), New Byte() {})
+        AddEmployee("E0040100000B0007")
+
+        Using f As New frmEditEmployee
+            f.Show()
+            WaitFor(Function() f.lblStatusMessage.Text <> "")
+            Dim Later As DateTime = Now.AddMilliseconds(500)
+            WaitFor(Function() Now > Later)
+            Assert.Equal("This tag is already in use.  Please use a different tag", f.lblStatusMessage.Text)
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeleteByDBIDRemovesTheEmployeeAndRecordsItForTheSync()
         TestEnv.NewWorkFolder()
         Dim Emp As EmployeeRecord = AddEmployee("E0040100000B0003")
