@@ -115,7 +115,9 @@ Public Class EmployeeRecord
     ''' <param name="DR">The DataRow for the User</param>
     ''' <remarks></remarks>
     Public Sub New(ByVal DR As DataRow)
-        Dim oDA = New DataAccess(DataAccess.enumDBType.SQLDatabase, My.Settings.SQLConnectionString, False)
+        ' Working disconnected, the qualifications come from the mobile file, as SystemManager.New
+        ' chooses its DBManager.
+        Dim oDA = If(WORKING_DISCONNECTED, New DataAccess(DataAccess.enumDBType.SQLCE, "Data Source=" & My.Settings.SQLCEFileLocation & ";", True), New DataAccess(DataAccess.enumDBType.SQLDatabase, My.Settings.SQLConnectionString, False))
         ' A missing column throws, the error is logged, and the remaining fields are left
         ' unset.
         Try

@@ -1,15 +1,15 @@
 ' Jobs 4 and 5, Inventory and Check In / Check Out: frmInventory and frmCheckInOut take tag reads
 ' from SysMgr.TagRead as the program's reader delivers them.
 Public Class CheckoutTests
-    Private Const Badge As String = "E0040100000000B1"
-    Private Const Rifle As String = "E004010000000001"
-    Private Const Pistol As String = "E004010000000002"
+    Friend Const Badge As String = "E0040100000000B1"
+    Friend Const Rifle As String = "E004010000000001"
+    Friend Const Pistol As String = "E004010000000002"
     Private Const Shotgun As String = "E004010000000003"
     Private Const Radio As String = "E004010000000004"
 
     ' Jane holds Rifle (valid) and Pistol (expired); each asset needs the qualification named
     ' after it, the radio needs Shotgun.
-    Private Shared Function Setup() As EmployeeRecord
+    Friend Shared Function Setup() As EmployeeRecord
         TestEnv.NewWorkFolder()
         UserSec.CurrentUser = New User("Sgt", "x")
         Dim db As DBManager = SysMgr.DBMgr
@@ -33,7 +33,7 @@ Public Class CheckoutTests
         Return emp
     End Function
 
-    Private Shared Sub Read(ByVal ParamArray Tags() As String)
+    Friend Shared Sub Read(ByVal ParamArray Tags() As String)
         For Each t In Tags
             SysMgr.mS002ctrl_RFIDTagsRead(Nothing, New List(Of ULong) From {Convert.ToUInt64(t, 16)})
         Next

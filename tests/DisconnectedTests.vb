@@ -73,6 +73,24 @@ Public Class DisconnectedTests
     End Sub
 
     <Fact>
+    Public Sub CheckOutDisconnectedTakesQualificationsFromTheMobileFile()
+        CheckoutTests.Setup()
+        Assert.True(SysMgr.DBMgr.CreateSQLCEDatabase(True, True))
+        Globals.WORKING_DISCONNECTED = True
+        Globals.SysMgr = New SystemManager
+        ' A real disconnection: the main database file is moved away.
+        File.Move(Path.Combine("dbserver", "SqlExpress", "Armory"), "Armory.away")
+        Using f As New frmCheckInOut
+            f.Show()
+            CheckoutTests.Read(CheckoutTests.Badge, CheckoutTests.Rifle, CheckoutTests.Pistol)
+            Assert.Contains("Qualification expired on", f.lblStatusMessage.Text)
+            f.Close()
+        End Using
+        Assert.Equal("O", SysMgr.DBMgr.GetAssetByTagID(CheckoutTests.Rifle).Disposition)
+        Assert.Equal("I", SysMgr.DBMgr.GetAssetByTagID(CheckoutTests.Pistol).Disposition)
+    End Sub
+
+    <Fact>
     Public Sub PasswordChangedDisconnectedReachesOnlyThatUser()
         TestEnv.NewWorkFolder()
         Assert.True(UserSec.SaveUser(New User("Admin", "12345678") With {.TagID = ""}))
