@@ -473,8 +473,8 @@ Public Class DBManager
     End Function
 
     ''' <summary>
-    ''' InsertTableRowsToCE inserts every row into the mobile file. It skips _ID, and QualID for
-    ''' Qualifications. RowTransferred is written as 1, so the copied rows do not count as dirty
+    ''' InsertTableRowsToCE inserts every row into the mobile file, keeping the main database's _ID
+    ''' and QualID. RowTransferred is written as 1, so the copied rows do not count as dirty
     ''' until a local edit sets the flag back to 0. A failed row is only written to the console.
     ''' </summary>
     Public Function InsertTableRowsToCE(ByVal TableName As String, ByVal TableRows As DataRowCollection, ByVal MarkAsTransferred As Boolean) As Boolean
@@ -491,18 +491,11 @@ Public Class DBManager
                 SqlValues = ""
                 sSQL = "Insert Into " & TableName & " ("
                 For Each c In dr.Table.Columns
-                    If c.ColumnName <> "_ID" Then
-
-                        If TableName.ToUpper = "QUALIFICATIONS" And c.ColumnName = "QualID" Then
-                            Continue For   'skip the qual ID, it's an autonumber field
-                        End If
-
-                        sSQL = sSQL & c.ColumnName & ", "
-                        If c.ColumnName.ToUpper = "ROWTRANSFERRED" Then
-                            SqlValues = SqlValues & "1, "
-                        Else
-                            SqlValues = SqlValues & "'" & SqlText(dr(c.ColumnName).ToString) & "', "
-                        End If
+                    sSQL = sSQL & c.ColumnName & ", "
+                    If c.ColumnName.ToUpper = "ROWTRANSFERRED" Then
+                        SqlValues = SqlValues & "1, "
+                    Else
+                        SqlValues = SqlValues & "'" & SqlText(dr(c.ColumnName).ToString) & "', "
                     End If
                 Next
                 sSQL = sSQL.Substring(0, sSQL.Length - 2)

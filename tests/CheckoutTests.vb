@@ -8,11 +8,15 @@ Public Class CheckoutTests
     Private Const Radio As String = "E004010000000004"
 
     ' Jane holds Rifle (valid) and Pistol (expired); each asset needs the qualification named
-    ' after it, the radio needs Shotgun.
-    Friend Shared Function Setup() As EmployeeRecord
+    ' after it, the radio needs Shotgun. DeletedFirst leaves a gap before Jane's _ID.
+    Friend Shared Function Setup(Optional ByVal DeletedFirst As Boolean = False) As EmployeeRecord
         TestEnv.NewWorkFolder()
         UserSec.CurrentUser = New User("Sgt", "x")
         Dim db As DBManager = SysMgr.DBMgr
+        If DeletedFirst Then
+            db.InsertEmployee(New EmployeeRecord With {.FirstName = "Temp", .LastName = "Worker", .TagID = "E0040100000000B9"})
+            db.DeleteEmployeeById(db.GetEmployeeByTagID("E0040100000000B9").DB_ID)
+        End If
         db.InsertLocation("Gate")
         db.InsertLocation("Range")
         Dim emp As New EmployeeRecord With {.FirstName = "Jane", .LastName = "Doe", .TagID = Badge, .EmployeeId = "1001", .Shift = "Day"}

@@ -91,6 +91,22 @@ Public Class DisconnectedTests
     End Sub
 
     <Fact>
+    Public Sub CheckOutDisconnectedAfterADeletionGoesToTheQualifiedEmployee()
+        Dim emp As EmployeeRecord = CheckoutTests.Setup(DeletedFirst:=True)
+        Assert.True(SysMgr.DBMgr.CreateSQLCEDatabase(True, True))
+        Globals.WORKING_DISCONNECTED = True
+        Globals.SysMgr = New SystemManager
+        Using f As New frmCheckInOut
+            f.Show()
+            CheckoutTests.Read(CheckoutTests.Badge, CheckoutTests.Rifle)
+            f.Close()
+        End Using
+        Dim a As AssetRecord = SysMgr.DBMgr.GetAssetByTagID(CheckoutTests.Rifle)
+        Assert.Equal("O", a.Disposition)
+        Assert.Equal(emp.DB_ID, a.CurrentUserID)
+    End Sub
+
+    <Fact>
     Public Sub PasswordChangedDisconnectedReachesOnlyThatUser()
         TestEnv.NewWorkFolder()
         Assert.True(UserSec.SaveUser(New User("Admin", "12345678") With {.TagID = ""}))
