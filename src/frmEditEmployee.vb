@@ -331,19 +331,19 @@ Public Class frmEditEmployee
             TagString = TagID.ToString("X16")
             If TagID < 1 Then Exit Sub
 
-            ' A tag in use keeps its "already in use" message.
+            ' A badge must be blank: a tag already held by an employee or an asset is refused and
+            ' scanning stays on. Repeated reads of it keep this message.
+            If SysMgr.DBMgr.EmployeeExists(TagString) Or SysMgr.DBMgr.AssetExists(TagString) Then
+                LastTagID = TagString
+                Me.lblStatusMessage.Text = "This tag is already in use.  Please use a different tag"
+                Exit Sub
+            End If
+
             If TagString = LastTagID Then
-                If Not (SysMgr.DBMgr.EmployeeExists(TagString) Or SysMgr.DBMgr.AssetExists(TagString)) Then Me.lblStatusMessage.Text = "Duplicate Tag"
+                Me.lblStatusMessage.Text = "Duplicate Tag"
                 Exit Sub
             Else
                 LastTagID = TagString
-            End If
-
-            ' A badge must be blank: a tag already held by an employee or an asset is refused and
-            ' scanning stays on.
-            If SysMgr.DBMgr.EmployeeExists(TagString) Or SysMgr.DBMgr.AssetExists(TagString) Then
-                Me.lblStatusMessage.Text = "This tag is already in use.  Please use a different tag"
-                Exit Sub
             End If
 
             LastTagUint = TagID
