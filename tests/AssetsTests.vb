@@ -5,15 +5,6 @@ Public Class AssetsTests
     Private Const Tag1 As String = "E004010012345678"
     Private Const Tag2 As String = "E004010000000002"
 
-    Private Shared Sub WaitFor(ByVal Done As Func(Of Boolean))
-        Dim Until As Date = Now.AddSeconds(10)
-        Do Until Done() OrElse Now > Until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Assert.True(Done())
-    End Sub
-
     Private Shared Sub PutTag(ByVal Field As String, ByVal TagID As String, ByVal Data As String)
         Dim bytes(127) As Byte
         System.Text.Encoding.UTF8.GetBytes(Data).CopyTo(bytes, 0)
@@ -72,10 +63,8 @@ Public Class AssetsTests
             f.Show()
             WaitFor(Function() f.lblTagID.Text = Tag1)
             ' Later reads of the same tag keep the message.
-            Dim Until As Date = Now.AddSeconds(0.5)
-            Do While Now < Until
-                Application.DoEvents()
-            Loop
+            Dim Later As Date = Now.AddSeconds(0.5)
+            WaitFor(Function() Now > Later)
             Assert.Equal("R-1", f.txtSerialNumber.Text)
             Assert.Equal("This tag is already in use.  Please use a different tag", f.lblStatusMessage.Text)
             f.Close()

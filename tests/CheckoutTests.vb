@@ -112,10 +112,7 @@ Public Class CheckoutTests
         Dim saved As DateTime = Now.AddSeconds(-1)
         Using f As New frmInventory
             f.Show()
-            Dim until As DateTime = Now.AddSeconds(10)
-            Do While f.lvTags.Items.Count < 3 AndAlso Now < until
-                Application.DoEvents()
-            Loop
+            WaitFor(Function() f.lvTags.Items.Count >= 3)
             Assert.Equal("Unknown", f.lvTags.Items("E0040100000000FF").SubItems(1).Text)
             f.btnSave.PerformClick()
             f.Close()

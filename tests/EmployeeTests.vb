@@ -3,14 +3,6 @@
 ' delete frmTagAssociation makes.
 Public Class EmployeeTests
 
-    Private Shared Sub WaitFor(ByVal Done As Func(Of Boolean))
-        Dim Limit As DateTime = Now.AddSeconds(15)
-        Do Until Done() OrElse Now > Limit
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-    End Sub
-
     Private Shared Function Badge(ByVal TagID As String) As String
         Return Text.Encoding.UTF8.GetString(File.ReadAllBytes(Path.Combine("Com2", TagID))).TrimEnd(Chr(0))
     End Function

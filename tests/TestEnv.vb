@@ -22,4 +22,16 @@ Public Module TestEnv
         Globals.SysMgr = New SystemManager
         Return folder
     End Function
+
+    ''' <summary>
+    ''' Lets the forms and the reader's events run until Done holds, for at most 10 seconds.
+    ''' </summary>
+    Public Sub WaitFor(ByVal Done As Func(Of Boolean))
+        Dim Until As Date = Now.AddSeconds(10)
+        Do Until Done() OrElse Now > Until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Assert.True(Done())
+    End Sub
 End Module
