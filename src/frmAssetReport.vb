@@ -32,17 +32,17 @@ Public Class frmAssetReport
         Dim HTML As String = ""
 
         Try
-            HTML = "<html><head><title> " & cboAssetTypes.Text & ":  Checked Out Assets</title></head>" & _
+            HTML = "<html><head><title> " & Net.WebUtility.HtmlEncode(cboAssetTypes.Text) & ":  Checked Out Assets</title></head>" & _
                    "<body><p><table border=""1"" style=""width:100%;font-family: Verdana; border-style: solid; border-color: Black"">" & _
                    "<tr><th>Serial Number</th><th>Assigned To</th><th>Checked Out For</th><th>Location</th>" & _
                    "<th>Authorized By</th><th>Date Checked Out</th></tr>"
 
             For Each ass As AssetRecord In Globals.SysMgr.DBMgr.GetSpecificAssets(cboAssetTypes.Text)
-                HTML &= "<tr align=""center""> <td> <b>" & ass.SerialNumber & "</b></td>"
-                HTML &= "<td>" & ass.CurrentUser.FullName & "</td>"
-                HTML &= "<td>" & ass.CheckedOutFor & "</td>"
-                HTML &= "<td>" & ass.CheckedOutLocation & "</td>"
-                HTML &= "<td>" & ass.AuthorizedBy & "</td>"
+                HTML &= "<tr align=""center""> <td> <b>" & Net.WebUtility.HtmlEncode(ass.SerialNumber) & "</b></td>"
+                HTML &= "<td>" & Net.WebUtility.HtmlEncode(ass.CurrentUser.FullName) & "</td>"
+                HTML &= "<td>" & Net.WebUtility.HtmlEncode(ass.CheckedOutFor) & "</td>"
+                HTML &= "<td>" & Net.WebUtility.HtmlEncode(ass.CheckedOutLocation) & "</td>"
+                HTML &= "<td>" & Net.WebUtility.HtmlEncode(ass.AuthorizedBy) & "</td>"
                 HTML &= "<td>" & ass.DateCHeckedOut.ToString & "</td></tr>"
             Next
 

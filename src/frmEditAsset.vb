@@ -62,9 +62,9 @@ Public Class frmEditAsset
             ' Shuts down whichever reader StartUpSystem chose from My.Settings.ReaderType.
             Select Case SysMgr.Reader_Type
                 Case SystemManager.ReaderType.L400
-                    SysMgr.L400Ctrl.Shutdown()
+                    If SysMgr.L400Ctrl IsNot Nothing Then SysMgr.L400Ctrl.Shutdown()
                 Case SystemManager.ReaderType.S002
-                    SysMgr.S002Ctrl.Shutdown()
+                    If SysMgr.S002Ctrl IsNot Nothing Then SysMgr.S002Ctrl.Shutdown()
             End Select
             Me.Close()
         End If
@@ -149,7 +149,7 @@ Public Class frmEditAsset
                 Me.cboAssetType.Items.Add(AS_Type)
             Next
         Catch Ex As Exception
-
+            AppLogger.LogMsgUncond(LogLevel.ERROR, "Error Loading Asset Types in edit Asset screen:  {0}", Utilities.getFullErrorMessage(Ex))
         End Try
     End Sub
 #Region "RFID Startup"
@@ -391,10 +391,6 @@ Public Class frmEditAsset
                 FoundRecord = SysMgr.DBMgr.GetAssetByTagID(TagString)
                 TagRecord = SysMgr.ReadAssetTag(TagID)
 
-                ' From here a save updates this record, because its AssetID is non-zero.
-                CurrentAsset = FoundRecord
-
-
                 If Not FoundRecord Is Nothing Then
                     'populate edit boxes
                     Me.txtSerialNumber.Text = FoundRecord.SerialNumber
@@ -432,10 +428,12 @@ Public Class frmEditAsset
                     Me.lblStatusMessage.Text = "This tag is already in use.  Please use a different tag"
 
                     ' Leaving here skips DisableRFIDReader, so the reader keeps scanning for
-                    ' another tag.
+                    ' another tag, and the form keeps the record it had.
                     Exit Sub
                 End If
 
+                ' From here a save updates this record, because its AssetID is non-zero.
+                CurrentAsset = FoundRecord
 
             Else
                 ' ClearFields blanks the tag label too, so the new tag ID is put back.
@@ -464,7 +462,7 @@ Public Class frmEditAsset
 
             If Not Me.CurrentAsset Is Nothing Then
                 If Me.CurrentAsset.TagID <> Me.lblTagID.Text Then
-                    If SysMgr.DBMgr.AssetExists(Me.CurrentAsset.TagID) Then
+                    If SysMgr.DBMgr.AssetExists(Me.lblTagID.Text) Then
                         MsgBox("Can't save -  This tag already exists")
                         Exit Sub
                     End If
@@ -472,6 +470,10 @@ Public Class frmEditAsset
                     SysMgr.CurrentAsset = Me.CurrentAsset
                 End If
                 SysMgr.CurrentAsset = Me.CurrentAsset
+            ElseIf SysMgr.DBMgr.AssetExists(Me.lblTagID.Text) Then
+                ' A new asset may not take a tag that another asset holds.
+                MsgBox("Can't save -  This tag already exists")
+                Exit Sub
             Else
                 SysMgr.CurrentAsset = New AssetRecord
             End If

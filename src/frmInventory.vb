@@ -19,9 +19,9 @@ Public Class frmInventory
         RemoveHandler SysMgr.TagRead, AddressOf sysmgr_HandleTagRead
         Select Case SysMgr.Reader_Type
             Case SystemManager.ReaderType.L400
-                SysMgr.L400Ctrl.Shutdown()
+                If SysMgr.L400Ctrl IsNot Nothing Then SysMgr.L400Ctrl.Shutdown()
             Case SystemManager.ReaderType.S002
-                SysMgr.S002Ctrl.Shutdown()
+                If SysMgr.S002Ctrl IsNot Nothing Then SysMgr.S002Ctrl.Shutdown()
         End Select
     End Sub
 

@@ -88,7 +88,7 @@ Public Class frmInventorySummary
             For Each Atot In AllTotals
                 ' Cells must stay in header order: item, quantity, issued (duty), armory (checked
                 ' in), training, OOS, misc, total out.
-                HTML &= "<tr align=""center""> <td> <b>" & Atot.AssetType & "</b></td>"
+                HTML &= "<tr align=""center""> <td> <b>" & Net.WebUtility.HtmlEncode(Atot.AssetType) & "</b></td>"
                 HTML &= "<td>" & Atot.TotalQuantity.ToString & "</td>"
                 HTML &= "<td>" & Atot.CheckOutDutyTotal.ToString & "</td>"
                 HTML &= "<td>" & Atot.CheckedInTotal.ToString & "</td>"

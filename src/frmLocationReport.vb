@@ -37,7 +37,7 @@ Public Class frmLocationReport
                 End If
             Next
 
-            If AllLocations.Count > 0 Then
+            If cboLocations.Items.Count > 0 Then
                 cboLocations.SelectedIndex = 0
             End If
 
@@ -91,12 +91,13 @@ Public Class frmLocationReport
         Try
             HTML = BeginningText()
             For Each ass In AssRecs
-                ' Cells must stay in the order of the header built in BeginningText.
-                HTML &= "<tr align=""center""> <td> <b>" & ass.Type & "</b></td>"
-                HTML &= "<td> <b>" & ass.SerialNumber & "</b></td>"
-                HTML &= "<td>" & ass.CheckedOutFor & "</td>"
-                HTML &= "<td>" & ass.CurrentUser.FullName & "</td>"
-                HTML &= "<td>" & ass.AuthorizedBy & "</td>"
+                ' Cells must stay in the order of the header built in BeginningText. The
+                ' records' text is written as text, not as markup.
+                HTML &= "<tr align=""center""> <td> <b>" & Net.WebUtility.HtmlEncode(ass.Type) & "</b></td>"
+                HTML &= "<td> <b>" & Net.WebUtility.HtmlEncode(ass.SerialNumber) & "</b></td>"
+                HTML &= "<td>" & Net.WebUtility.HtmlEncode(ass.CheckedOutFor) & "</td>"
+                HTML &= "<td>" & Net.WebUtility.HtmlEncode(ass.CurrentUser.FullName) & "</td>"
+                HTML &= "<td>" & Net.WebUtility.HtmlEncode(ass.AuthorizedBy) & "</td>"
                 HTML &= "<td>" & ass.DateCHeckedOut.ToString & "</td></tr>"
             Next
 
@@ -129,7 +130,7 @@ Public Class frmLocationReport
         Try
             Text = "<!DOCTYPE html PUBLIC -//W3C//DTD XHTML 1.1//EN " & _
                    "http://www.w3.org/TR/xhtml11/DTD/xhtml11.dtd>" & _
-       "<html><head><title> " & cboLocations.Text & ":  Assets By Location</title><style type=""text/css"">" & _
+       "<html><head><title> " & Net.WebUtility.HtmlEncode(cboLocations.Text) & ":  Assets By Location</title><style type=""text/css"">" & _
                 "h1 {font-size:40px;} " & _
                 "h1.sansserif{font-family:Arial,Helvetica,sans-serif;}" & _
                 "h2 {font-size:30px;} " & _

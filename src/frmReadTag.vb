@@ -422,9 +422,9 @@ Public Class frmReadTag
         ' Shut down the rfid reader        
         Select Case Globals.SysMgr.Reader_Type
             Case Is = SystemManager.ReaderType.L400
-                Globals.SysMgr.L400Ctrl.Shutdown()
+                If Globals.SysMgr.L400Ctrl IsNot Nothing Then Globals.SysMgr.L400Ctrl.Shutdown()
             Case Is = SystemManager.ReaderType.S002
-                Globals.SysMgr.S002Ctrl.Shutdown()
+                If Globals.SysMgr.S002Ctrl IsNot Nothing Then Globals.SysMgr.S002Ctrl.Shutdown()
         End Select
         ' Start shutdown the UI
         Me.Close()

@@ -526,7 +526,8 @@ Public Class frmStartUp
             Dim FILENAME_WITHOUT_PATH As String = System.IO.Path.GetFileName(FullFileName)
             mAsyncManager.CopyFileToHandHeld(Globals.DeskTopDirectory, FILENAME_WITHOUT_PATH, ConfirmReplace)
         Catch ex As System.Exception
-            Throw ex
+            ' Shown here, so that one file that can't be sent does not stop the others.
+            MsgBox("Error sending files to the handheld:  " & ex.Message)
         End Try
     End Function
 
@@ -620,8 +621,8 @@ Public Class frmStartUp
         xmlDoc.XmlResolver = Nothing
         Dim startNode As Xml.XmlElement = Nothing
         Dim empQualNode As Xml.XmlElement = Nothing
-        ' These values are declared outside the loop. A record that leaves out a field therefore
-        ' reuses the value from the previous record, or 0 or the default date on the first record.
+        ' These values are declared outside the loop and set back for each record, so a record
+        ' that leaves out a field gets 0, the default date or an empty serial number.
         Dim EmployeeID As Integer
         Dim QualID As Integer
         Dim EmpQualDate As DateTime
@@ -637,6 +638,7 @@ Public Class frmStartUp
             xmlDoc.Load(FileName)
             startNode = xmlDoc.ChildNodes(0)
             For Each empQualNode In startNode.ChildNodes
+                EmployeeID = 0 : QualID = 0 : EmpQualDate = Nothing : EmpQualExpDate = Nothing : SerialNumber = ""
                 'loop through each child node and read the qualification values
                 For Each crNode As Xml.XmlElement In empQualNode.ChildNodes
                     Select Case crNode.Name.ToUpper
@@ -730,21 +732,24 @@ Public Class frmStartUp
 
 
     Private Sub llCurrentInventory_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llCurrentInventory.LinkClicked
-        Dim f As New frmInventorySummary
-        f.ShowDialog()
+        Using f As New frmInventorySummary
+            f.ShowDialog()
+        End Using
 
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
-        Dim f As New frmAssetReport
-        f.ShowDialog()
+        Using f As New frmAssetReport
+            f.ShowDialog()
+        End Using
 
     End Sub
 
     Private Sub llDuplicateBadge_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llDuplicateBadge.LinkClicked
         If UserSec.CurrentUser.IsAdmin Then
-            Dim f As New frmDuplicateBadge
-            f.ShowDialog()
+            Using f As New frmDuplicateBadge
+                f.ShowDialog()
+            End Using
         Else
             MsgBox("You must be an administrator to create a duplicate badge")
         End If
@@ -752,8 +757,9 @@ Public Class frmStartUp
     End Sub
 
     Private Sub llLocationReport_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llLocationReport.LinkClicked
-        Dim f As New frmLocationReport
-        f.ShowDialog()
+        Using f As New frmLocationReport
+            f.ShowDialog()
+        End Using
 
     End Sub
 

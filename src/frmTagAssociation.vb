@@ -58,7 +58,7 @@ Public Class frmTagAssociation
             lblEmployeeCount.Text = lvEmployees.Items.Count.ToString & " Employee Records"
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
     End Sub
@@ -83,8 +83,8 @@ Public Class frmTagAssociation
             lblAssetCount.Text = lvAssets.Items.Count.ToString & " Asset Records"
 
         Catch ex As Exception
-            ' Load errors are shown to the user here, while LoadEmployees ignores them; in both
-            ' cases the count label is left unchanged.
+            ' Load errors are shown to the user, as in LoadEmployees; the count label is left
+            ' unchanged.
             MsgBox(ex.Message)
         End Try
     End Sub
@@ -238,7 +238,7 @@ Public Class frmTagAssociation
                 MsgBox("You must select ONE asset to delete")
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -322,7 +322,7 @@ Public Class frmTagAssociation
                 MsgBox("You must select ONE employee to delete")
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -366,14 +366,16 @@ Public Class frmTagAssociation
 #End Region  ' Employee Buttons
 
     Private Sub btnReadTag_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReadTag.Click
-        Dim f As New frmReadTag
-        f.ShowDialog()
+        Using f As New frmReadTag
+            f.ShowDialog()
+        End Using
 
     End Sub
 
     Private Sub btnReadTag2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReadTag2.Click
-        Dim f As New frmReadTag
-        f.ShowDialog()
+        Using f As New frmReadTag
+            f.ShowDialog()
+        End Using
 
     End Sub
 End Class

@@ -67,8 +67,14 @@ Public Class AssetsTests
             WaitFor(Function() Now > Later)
             Assert.Equal("R-1", f.txtSerialNumber.Text)
             Assert.Equal("This tag is already in use.  Please use a different tag", f.lblStatusMessage.Text)
+            ' Save does not make the refused tag's asset over.
+            f.txtSerialNumber.Text = "N-1"
+            WithoutMessageBoxes(AddressOf f.btnSave.PerformClick)
             f.Close()
         End Using
+        Assert.Equal("R-1", SysMgr.DBMgr.GetAssetByTagID(Tag1).SerialNumber)
+        Assert.Single(SysMgr.DBMgr.GetAllAssets())
+        Assert.StartsWith("R-1" & Chr(3), TagText("Com2", Tag1))
     End Sub
 
     <Fact>
@@ -85,6 +91,27 @@ Public Class AssetsTests
         End Using
         Assert.Equal("R-2", SysMgr.DBMgr.GetAssetByTagID(Tag1).SerialNumber)
         Assert.StartsWith("R-2" & Chr(3), TagText("Com2", Tag1))
+    End Sub
+
+    <Fact>
+    Public Sub EditAssetTakesNewBlankTagReadAfterReaderRestart()
+        TestEnv.NewWorkFolder()
+        Dim rec As AssetRecord = SeedAsset(Tag1, "R-1")
+        File.Delete(Path.Combine("Com2", Tag1))
+        PutTag("Com2", Tag2, "")
+        Using f As New frmEditAsset(rec)
+            f.Show()
+            WaitFor(Function() SysMgr.S002Ctrl.IsConnected)
+            GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.llStartReader, New Object() {New LinkLabelLinkClickedEventArgs(Nothing)})
+            WaitFor(Function() f.lblTagID.Text = Tag2)
+            f.txtSerialNumber.Text = "R-1"
+            f.cboAssetType.Text = "Rifle"
+            WithoutMessageBoxes(AddressOf f.btnSave.PerformClick)
+            f.Close()
+        End Using
+        Assert.Equal(rec.AssetID, SysMgr.DBMgr.GetAssetByTagID(Tag2).AssetID)
+        Assert.False(SysMgr.DBMgr.AssetExists(Tag1))
+        Assert.StartsWith("R-1" & Chr(3), TagText("Com2", Tag2))
     End Sub
 
     <Fact>

@@ -2,7 +2,7 @@ Imports System.Reflection
 
 ' Jobs 6 and 8, reports and Sync HandHeld: each report form's Load writes its HTML file in the
 ' temp folder; SynchHandheld (what the Sync HandHeld button runs) exports to and loads from the
-' HandHeld folder. Message boxes are closed by a timer so that they do not block the test.
+' HandHeld folder. Message boxes are closed by TestEnv.WithoutMessageBoxes.
 Public Class ReportsTests
 
     ' Two types (Rifle listed first), two locations and five assets: checked out to Gate 1 two
@@ -29,18 +29,6 @@ Public Class ReportsTests
         WithoutMessageBoxes(AddressOf f.Show)
         Return File.ReadAllText(Path.GetTempPath + FileName)
     End Function
-
-    Private Shared Sub WithoutMessageBoxes(ByVal Work As Action)
-        Using t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
-                                       If Application.OpenForms(i).GetType.Name = "MessageBoxForm" Then Application.OpenForms(i).Close()
-                                   Next
-                               End Sub
-            t.Start()
-            Work()
-        End Using
-    End Sub
 
     <Fact>
     Public Sub InventorySummaryCountsEachType()
@@ -69,14 +57,17 @@ Public Class ReportsTests
     <Fact>
     Public Sub LocationReportListsCheckedOutAssetsThereAndShowAllListsEvery()
         MakeAssets()
+        AddAsset("Rifle", "F&3 <new>", "O", Now, "", "Gate 1")
         Using f As New frmLocationReport
             Dim html As String = Report(f, "LocationReport.html")
             Assert.Contains("<b>R-1</b>", html)
+            ' A record's text is shown as text.
+            Assert.Contains("<b>F&amp;3 &lt;new&gt;</b>", html)
             Assert.DoesNotContain("R-2", html)
             Assert.DoesNotContain("F-1", html)
             f.btnShowAll.PerformClick()
             html = File.ReadAllText(Path.GetTempPath + "LocationReport.html")
-            Assert.Equal(5, html.Split(New String() {"<tr align"}, StringSplitOptions.None).Length - 1)
+            Assert.Equal(6, html.Split(New String() {"<tr align"}, StringSplitOptions.None).Length - 1)
         End Using
     End Sub
 

@@ -34,4 +34,19 @@ Public Module TestEnv
         Loop
         Assert.True(Done())
     End Sub
+
+    ''' <summary>
+    ''' Runs Work with a timer closing the message boxes it shows, so that they do not block the test.
+    ''' </summary>
+    Public Sub WithoutMessageBoxes(ByVal Work As Action)
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
+                                       If Application.OpenForms(i).GetType.Name = "MessageBoxForm" Then Application.OpenForms(i).Close()
+                                   Next
+                               End Sub
+            t.Start()
+            Work()
+        End Using
+    End Sub
 End Module
