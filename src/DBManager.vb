@@ -61,8 +61,8 @@ Public Class DBManager
 
 
     ''' <summary>
-    ''' BackUpDatabase treats BackUpDir as the full target path. It returns True only when the call
-    ''' reports exactly 1 row.
+    ''' BackUpDatabase treats BackUpDir as the full target path. It returns True when the call
+    ''' reports -1, as SQL Server does for a BACKUP statement.
     ''' </summary>
     Public Function BackUpDatabase(ByVal BackUpDir As String) As Boolean
 
@@ -75,7 +75,7 @@ Public Class DBManager
             sSQL = "BackUp Database " & My.Settings.DBName & " To disk = '" & SqlText(BackUpDir) & "'"
             ReturnVal = DA.ExecuteNonQuery(sSQL)
 
-            Return (ReturnVal = 1)
+            Return (ReturnVal = -1)
 
         Catch x As Exception
             AppLogger.LogMsg(LogLevel.ERR, "Globals: Exception in DBManager.gethistory: {0}", x.Message)
@@ -253,9 +253,9 @@ Public Class DBManager
     ''' named by My.Settings.SQLConnectionString, not into this instance's DA. Users, Assets and
     ''' Employees rows are updated in place when a match exists and inserted otherwise. Every other
     ''' table is insert-only. _ID is never copied, so the main database assigns its own identity.
-    ''' The RowTransferred column is always written as 1. A failed insert is only written to the
-    ''' console and the loop goes on. A failed update escapes to the outer catch, which stops the
-    ''' remaining rows and skips the marking step.
+    ''' The RowTransferred column is always written as 1. A failed insert is written to the
+    ''' console, its mobile row stays untransferred and the loop goes on. A failed update escapes
+    ''' to the outer catch, which stops the remaining rows and skips the marking step.
     ''' </summary>
     Public Function InsertTableRowsToSqlServer(ByVal TableName As String, ByVal TableRows As DataRowCollection) As Boolean
 
@@ -265,6 +265,7 @@ Public Class DBManager
         Dim SqlValues As String = ""
 
         Dim DB As New DBManager(My.Settings.SQLConnectionString)
+        Dim Failed As New List(Of DataRow)
 
         Try
 
@@ -320,6 +321,7 @@ Public Class DBManager
                             Catch ex As Exception
                                 Console.WriteLine(NapexCommon.Utilities.getFullErrorMessage(ex))
                                 Console.Write(sSQL)
+                                Failed.Add(dr)
                             End Try
 
                         End If
@@ -369,6 +371,7 @@ Public Class DBManager
                             Catch ex As Exception
                                 Console.WriteLine(NapexCommon.Utilities.getFullErrorMessage(ex))
                                 Console.Write(sSQL)
+                                Failed.Add(dr)
                             End Try
 
                         End If
@@ -417,6 +420,7 @@ Public Class DBManager
                             Catch ex As Exception
                                 Console.WriteLine(NapexCommon.Utilities.getFullErrorMessage(ex))
                                 Console.Write(sSQL)
+                                Failed.Add(dr)
                             End Try
 
                         End If
@@ -450,6 +454,7 @@ Public Class DBManager
                         Catch ex As Exception
                             Console.WriteLine(NapexCommon.Utilities.getFullErrorMessage(ex))
                             Console.Write(sSQL)
+                            Failed.Add(dr)
                         End Try
 
                     Next
@@ -457,9 +462,13 @@ Public Class DBManager
             End Select
 
             ' This marks every row of the mobile table, including rows not in TableRows. It is
-            ' reached only when nothing escaped the Select block.
+            ' reached only when nothing escaped the Select block. A row whose insert failed is
+            ' then set back to 0 by its key, the table's first column, so the next sync retries it.
             sSQL = "Update " & TableName & " Set RowTransferred = 1"
             ceDB.DA.ExecuteNonQuery(sSQL)
+            For Each dr As DataRow In Failed
+                ceDB.DA.ExecuteNonQuery("Update " & TableName & " Set RowTransferred = 0 Where " & dr.Table.Columns(0).ColumnName & " = @Key", New Dictionary(Of String, Object) From {{"@Key", dr(0)}})
+            Next
             Return True
 
         Catch ex As Exception
@@ -1063,11 +1072,11 @@ Public Class DBManager
             cmdText &= " Where _ID = {17}"
 
 
-            ' SerialNumber, Disposition, LastUser and CurrentUser are dereferenced here whether or
-            ' not they were used above. If any is Nothing, the call lands in the catch and the
-            ' function returns False. Dates go in through ToString, in the current culture's
-            ' format.
-            Dim q As String = String.Format(cmdtext, SqlText(AssRec.Type), SqlText(AssRec.TagID), SqlText(AssRec.SerialNumber.Trim), SqlText(AssRec.Disposition.Trim), SqlText(AssRec.LastUser.FullName), AssRec.DateCheckedIn.ToString, AssRec.DateCHeckedOut.ToString, SqlText(AssRec.CurrentUser.FullName), AssRec.CleaningDate, AssRec.TestFireDate, SqlText(AssRec.Misc), SqlText(AssRec.CheckedOutFor), AssRec.CurrentUserID, AssRec.InspectionDate, SqlText(AssRec.Shift), SqlText(AssRec.CheckedOutLocation), SqlText(AssRec.AuthorizedBy), AssRec.AssetID)
+            ' SerialNumber and Disposition are dereferenced here whether or not they were used
+            ' above. If either is Nothing, the call lands in the catch and the function returns
+            ' False. A LastUser or CurrentUser of Nothing gives an empty name. Dates go in through
+            ' ToString, in the current culture's format.
+            Dim q As String = String.Format(cmdtext, SqlText(AssRec.Type), SqlText(AssRec.TagID), SqlText(AssRec.SerialNumber.Trim), SqlText(AssRec.Disposition.Trim), SqlText(AssRec.LastUser?.FullName), AssRec.DateCheckedIn.ToString, AssRec.DateCHeckedOut.ToString, SqlText(AssRec.CurrentUser?.FullName), AssRec.CleaningDate, AssRec.TestFireDate, SqlText(AssRec.Misc), SqlText(AssRec.CheckedOutFor), AssRec.CurrentUserID, AssRec.InspectionDate, SqlText(AssRec.Shift), SqlText(AssRec.CheckedOutLocation), SqlText(AssRec.AuthorizedBy), AssRec.AssetID)
 
             result = DA.ExecuteNonQuery(q)
 

@@ -140,10 +140,12 @@ Public Class AssetsTests
     Public Sub SaveAssetInsertsNewTagAndUpdatesExistingOne()
         TestEnv.NewWorkFolder()
         Dim rec As New AssetRecord
-        rec.TagID = Tag1 : rec.SerialNumber = "S-1" : rec.Type = "Rifle" : rec.DateCheckedIn = Today
+        rec.TagID = Tag1 : rec.SerialNumber = "S-1" : rec.Type = "Rifle" : rec.DateCheckedIn = Today.AddHours(15)
         Assert.True(SysMgr.SaveAsset(rec, ""))
         rec = SysMgr.DBMgr.GetAssetByTagID(Tag1)
-        rec.SerialNumber = "S-2"
+        Assert.Equal(15, rec.DateCheckedIn.Hour)
+        ' As a record read from a tag: no last or current user.
+        rec.SerialNumber = "S-2" : rec.LastUser = Nothing : rec.CurrentUser = Nothing
         Assert.True(SysMgr.SaveAsset(rec, ""))
         Assert.Equal(1, SysMgr.DBMgr.GetAllAssets().Count)
         Assert.Equal("S-2", SysMgr.DBMgr.GetAssetByTagID(Tag1).SerialNumber)

@@ -139,5 +139,13 @@ Public Class DisconnectedTests
         ' A row added while disconnected has RowTransferred NULL.
         Assert.True(New DBManager("Data Source=" & Armory.My.Settings.SQLCEFileLocation & ";", True).InsertAssRec(NewAsset("A000000000000002", "SN-2"), ""))
         Assert.True(main.MobileRecordsToTransfer)
+
+        ' A sync while the main database is away keeps the row for the next sync.
+        File.Move(Path.Combine("dbserver", "SqlExpress", "Armory"), "Armory.away")
+        SyncAnswering(main)
+        File.Move("Armory.away", Path.Combine("dbserver", "SqlExpress", "Armory"))
+        Assert.True(main.MobileRecordsToTransfer)
+        SyncAnswering(main)
+        Assert.True(main.AssetExists("A000000000000002"))
     End Sub
 End Class

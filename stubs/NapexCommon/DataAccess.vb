@@ -156,12 +156,12 @@ Public Class DataAccess
         Return t
     End Function
 
-    ''' <summary>Returns the number of rows changed (1 for a BACKUP DATABASE).</summary>
+    ''' <summary>Returns the number of rows changed (-1 for a BACKUP DATABASE, as SQL Server reports it).</summary>
     Public Function ExecuteNonQuery(ByVal Sql As String) As Integer
         Return ExecuteNonQuery(Sql, Nothing)
     End Function
 
-    Friend Function ExecuteNonQuery(ByVal Sql As String, ByVal Parameters As IDictionary(Of String, Object)) As Integer
+    Public Function ExecuteNonQuery(ByVal Sql As String, ByVal Parameters As IDictionary(Of String, Object)) As Integer
         If Not IsCompact AndAlso Sql IsNot Nothing Then
             Dim m As Text.RegularExpressions.Match = BackupPattern.Match(Sql)
             If m.Success Then Return BackUp(m.Groups(1).Value, m.Groups(2).Value.Replace("''", "'"))
@@ -182,7 +182,7 @@ Public Class DataAccess
             Throw New InvalidOperationException("Database '" & DBName & "' does not exist. BACKUP DATABASE is terminating abnormally.")
         End If
         IO.File.Copy(source, Target.Replace("\"c, "/"c), True)
-        Return 1
+        Return -1
     End Function
 
     Public Function executeScalar(ByVal Sql As String) As Object
