@@ -121,8 +121,9 @@ Public Class DBManager
     ''' <summary>
     ''' CreateSQLCEDatabase creates the mobile file at SQLCEFileLocation and builds its tables from
     ''' resource scripts. It returns True only after every script has run and the optional copy is
-    ''' done. If the old file can't be deleted, it shows a message and returns False. If a script
-    ''' fails, it shows the error, writes the failing CommandText to the console and returns False.
+    ''' done. If a transfer the user chose leaves rows behind, or the old file can't be deleted (with
+    ''' a message), it keeps the old file and returns False. If a script fails, it shows the
+    ''' error, writes the failing CommandText to the console and returns False.
     ''' </summary>
     Public Function CreateSQLCEDatabase(ByVal CreateNewDB As Boolean, ByVal CopyData As Boolean) As Boolean
 
@@ -137,9 +138,11 @@ Public Class DBManager
                     If MobileRecordsToTransfer() Then
                         If MsgBox("There are records to transfer back to the main database.  You must do that before creating the mobile database.  Would you like to transfer records? " + vbCrLf + "(If you choose now, the data will be lost", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                             Me.SyncMobileToMainDB()
+                            If MobileRecordsToTransfer() Then Exit Function
                         End If
                     End If
-                    ' The file is deleted whether or not the user chose to transfer first.
+                    ' The file is deleted when the user declines the transfer, or after a transfer
+                    ' that left no rows behind.
                     File.Delete(My.Settings.SQLCEFileLocation)
                 End If
             Catch ex As Exception

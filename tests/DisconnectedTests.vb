@@ -4,10 +4,11 @@
 Public Class DisconnectedTests
 
     ''' <summary>
-    ''' Runs SyncMobileToMainDB answering each of its message boxes with Yes (a MsgBox left open
-    ''' blocks the test) and returns how many it showed.
+    ''' Runs SyncMobileToMainDB (or CreateSQLCEDatabase, as Work Disconnected does) answering each
+    ''' of its message boxes with Yes (a MsgBox left open blocks the test) and returns how many it
+    ''' showed.
     ''' </summary>
-    Private Shared Function SyncAnswering(ByVal DB As DBManager) As Integer
+    Private Shared Function SyncAnswering(ByVal DB As DBManager, Optional ByVal NewMobileFile As Boolean = False) As Integer
         Dim shown As Integer = 0
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
@@ -20,7 +21,7 @@ Public Class DisconnectedTests
                                    Next
                                End Sub
             t.Start()
-            DB.SyncMobileToMainDB()
+            If NewMobileFile Then DB.CreateSQLCEDatabase(True, True) Else DB.SyncMobileToMainDB()
         End Using
         Return shown
     End Function
@@ -140,9 +141,11 @@ Public Class DisconnectedTests
         Assert.True(New DBManager("Data Source=" & Armory.My.Settings.SQLCEFileLocation & ";", True).InsertAssRec(NewAsset("A000000000000002", "SN-2"), ""))
         Assert.True(main.MobileRecordsToTransfer)
 
-        ' A sync while the main database is away keeps the row for the next sync.
+        ' A sync while the main database is away keeps the row for the next sync, and so does
+        ' Work Disconnected's new mobile file, after the transfer it asks for.
         File.Move(Path.Combine("dbserver", "SqlExpress", "Armory"), "Armory.away")
         SyncAnswering(main)
+        SyncAnswering(main, NewMobileFile:=True)
         File.Move("Armory.away", Path.Combine("dbserver", "SqlExpress", "Armory"))
         Assert.True(main.MobileRecordsToTransfer)
         SyncAnswering(main)
