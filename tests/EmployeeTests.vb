@@ -111,6 +111,7 @@ Public Class EmployeeTests
         TestEnv.NewWorkFolder()
         Dim Emp As EmployeeRecord = AddEmployee("E0040100000B0003")
         SysMgr.DBMgr.SaveEmployeeQualification(Emp.DB_ID, 1, Today, Today, "")
+        AddEmployee("E0040100000B0005") ' a newer employee, whose ID must not be recorded
 
         Assert.True(SysMgr.DBMgr.DeleteEmployeeById(Emp.DB_ID))
 
