@@ -44,8 +44,7 @@ Public Class AssetRecord
 
 
     Public Sub New(ByVal DR As DataRow)
-        ' SetValuesByDataRow reports any failure only as False, so the cause of the error is
-        ' lost here.
+        ' SetValuesByDataRow logs the cause of any failure and reports it here only as False.
         If Not SetValuesByDataRow(DR) Then
             Throw New System.Exception("Error creating new asset record:  Unknown Error")
         End If
@@ -68,6 +67,7 @@ Public Class AssetRecord
         ' The declared size is discarded; Split returns a new array sized by the number of
         ' Chr(3) separators found.
         Dim Items(4) As String
+        Me.TagID = TagID
         Try
             ' Split never yields Nothing elements, so the checks below do not skip empty
             ' fields. An index past the end, or a field that will not convert, throws into the
@@ -122,7 +122,7 @@ Public Class AssetRecord
             If oResults IsNot Nothing Then
                 Select Case oResults.Tables(0).Rows.Count
                     Case 1
-                        Me.SetValuesByDataRow(oResults.Tables(0).Rows(0))
+                        If Not Me.SetValuesByDataRow(oResults.Tables(0).Rows(0)) Then Throw New System.Exception("Error creating new asset record:  Unknown Error")
                     ' This exception is caught below, logged and rethrown wrapped, like any
                     ' other failure.
                     Case Is > 1
@@ -266,6 +266,7 @@ Public Class AssetRecord
             End If
             Return True
         Catch ex As Exception
+            Logger.AppLogger.LogMsgUncond(Logger.LogLevel.ErrorException, "Error setting asset record values:  {0}", Utilities.getFullErrorMessage(ex))
             Return False
         End Try
     End Function

@@ -195,6 +195,8 @@ Public Class EmployeeRecord
 
     Public Property FullName() As String
         Get
+            ' A record made from tag data has the name only as the badge carries it.
+            If _Fullname IsNot Nothing Then Return _Fullname
             If FirearmsInstructor Then
                 Return FirstName & " " & LastName & " - " & Shift & " (FAI)"
             Else
@@ -285,12 +287,12 @@ Public Class UserQualification
             ' QualID converts implicitly from the string.
             QualID = oDR("QualID").ToString
             SerialNumber = oDR("SerialNumber").ToString
-            If Not oDR("DateQualified") Is Nothing Then
+            If Not IsDBNull(oDR("DateQualified")) Then
                 DateQualified = CDate(oDR("DateQualified").ToString)
             Else
                 DateQualified = CDate("01/01/1900")
             End If
-            If Not oDR("ExpirationDate") Is Nothing Then
+            If Not IsDBNull(oDR("ExpirationDate")) Then
                 ExpirationDate = CDate(oDR("ExpirationDate").ToString)
             Else
                 ExpirationDate = CDate("01/01/1900")

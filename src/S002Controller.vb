@@ -321,11 +321,12 @@ Public Class S002Controller
 			Else
 				retval = False
 			End If
-			localReader.Disconnect()
-			localReader = Nothing
 
 		Catch ex As Exception
 			retval = False
+		Finally
+			localReader.Disconnect()
+			localReader = Nothing
 		End Try
 		Return retval
 	End Function

@@ -34,7 +34,7 @@ Public Class SystemManager
             mS002Ctrl = value
             ' The comm object is taken from the new controller, so reads and writes use that
             ' controller's link.
-            mS002Comm = mS002Ctrl.S002Comm
+            mS002Comm = If(mS002Ctrl Is Nothing, Nothing, mS002Ctrl.S002Comm)
 
             If Not (mS002Ctrl Is Nothing) Then
                 AddHandler mS002Ctrl.StatusChange, AddressOf ms002Ctrl_StatusChange
@@ -58,7 +58,7 @@ Public Class SystemManager
                 AddHandler mL400Ctrl.StatusChange, AddressOf mL400Ctrl_StatusChange
                 AddHandler mL400Ctrl.RFIDTagsRead, AddressOf mL400Ctrl_RFIDTagsRead
             End If
-            mL400Comm = mL400Ctrl.L400Comm
+            mL400Comm = If(mL400Ctrl Is Nothing, Nothing, mL400Ctrl.L400Comm)
         End Set
     End Property
 
@@ -339,7 +339,7 @@ Public Class SystemManager
                 Dim TestMask As Byte = 63
                 ' This path always uses 4-byte blocks and ignores BlockSize.
                 Dim CNT As Integer = CInt(bArray.Length / 4) + 1
-                If Not mS002Comm.ISOSetAlikeWritingRequestTimings(TestMask, CByte(0)) Then Return True
+                If Not mS002Comm.ISOSetAlikeWritingRequestTimings(TestMask, CByte(0)) Then Return False
 
                 If mS002Comm.ISOWriteTagBuffer(0, CNT, bArray, CByte(4), True) Then
                     Return True
@@ -378,7 +378,8 @@ Public Class SystemManager
             End If
             Return True
         Catch ex As Exception
-            ' Exceptions are swallowed here, and the method returns False.
+            ' Exceptions are logged here, and the method returns False.
+            AppLogger.LogMsgUncond(Logger.LogLevel.ErrorsOnly, "Error writing tag buffer:  {0}", ex.Message)
             Application.DoEvents()
         End Try
         Return False
@@ -429,9 +430,9 @@ Public Class SystemManager
 
     Public Sub New()
         Try
-            ' DBMgr is created only when a connection string is set. In disconnected mode the SQL
-            ' Server Compact file is used instead.
-            If My.Settings.SQLConnectionString <> "" Then
+            ' DBMgr is created when a connection string is set or when working disconnected. In
+            ' disconnected mode the SQL Server Compact file is used instead.
+            If My.Settings.SQLConnectionString <> "" OrElse WORKING_DISCONNECTED Then
                 If WORKING_DISCONNECTED Then
                     DBMgr = New DBManager("Data Source=" & My.Settings.SQLCEFileLocation & ";", True)
                 Else
@@ -447,13 +448,14 @@ Public Class SystemManager
     End Sub
     Public Function EncodeInventoryID() As String
         Dim ID As String = ""
-        Dim RND As New Random()
+        ' One generator for every call: generators made in the same tick share a seed.
+        Static RND As New Random()
         ' Random.Next excludes its upper bound, so the suffix is always 5 digits, from 10000 to
         ' 99998.
         Dim RandomNumber As Integer = RND.Next(10000, 99999)
         ' The result is 22 digits: a 17-digit timestamp down to milliseconds, followed by the
         ' 5-digit suffix.
-        ID = Format(Now, "yyyyMMddHHmmssfff") & RandomNumber.ToString()
+        ID = Now.ToString("yyyyMMddHHmmssfff", Globalization.CultureInfo.InvariantCulture) & RandomNumber.ToString()
         Return ID
     End Function
     Public Function DecodeInventoryID(ByVal InventoryID As String, ByRef INVNumber As Integer) As Date
@@ -464,7 +466,7 @@ Public Class SystemManager
         ' accurate to the second.
         Day = InventoryID.Substring(4, 2) & "/" & InventoryID.Substring(6, 2) & "/" & InventoryID.Substring(0, 4) & " " & _
         InventoryID.Substring(8, 2) & ":" & InventoryID.Substring(10, 2) & ":" & InventoryID.Substring(12, 2)
-        Return CDate(Day)
+        Return Date.Parse(Day, Globalization.CultureInfo.InvariantCulture)
     End Function
 
     Public Enum ReaderType

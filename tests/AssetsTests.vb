@@ -187,6 +187,32 @@ Public Class AssetsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub S002ReadsKeepTagIDAndNameAndE007WriteNeedsTheReader()
+        TestEnv.NewWorkFolder()
+        SeedAsset(Tag1, "R-1")
+        Dim emp As New EmployeeRecord With {.FirstName = "Jane", .LastName = "Doe", .Shift = "Day", .FirearmsInstructor = True}
+        PutTag("Com2", Tag2, emp.TagString)
+        SysMgr.Reader_Type = SystemManager.ReaderType.S002
+        SysMgr.S002Ctrl = New S002Controller("Com2")
+        ' Not started yet: an E007 tag's write timings cannot be set, so nothing is written.
+        Assert.False(SysMgr.WriteTagData("R-1", 4, Convert.ToUInt64("E007010000000007", 16), False))
+        SysMgr.S002Ctrl.Start()
+        Try
+            WaitFor(Function() SysMgr.S002Ctrl.IsConnected)
+            Assert.Equal(Tag1, SysMgr.ReadAssetTag(Convert.ToUInt64(Tag1, 16)).TagID)
+            Dim back As EmployeeRecord = SysMgr.ReadEmployeeBadge(Convert.ToUInt64(Tag2, 16))
+            Assert.Equal("Jane Doe - Day (FAI)", back.FullName)
+            Assert.Equal(emp.TagString, back.TagString)
+        Finally
+            SysMgr.S002Ctrl.Shutdown()
+        End Try
+        ' Readers are detached with Nothing.
+        SysMgr.S002Ctrl = Nothing
+        SysMgr.L400Ctrl = New L400Controller()
+        SysMgr.L400Ctrl = Nothing
+    End Sub
+
     Private Shared Function SyncLockedContains(ByVal Seen As List(Of ULong), ByVal ID As ULong) As Boolean
         SyncLock Seen
             Return Seen.Contains(ID)

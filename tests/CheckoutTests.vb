@@ -50,6 +50,8 @@ Public Class CheckoutTests
     <Fact>
     Public Sub CheckOutToQualifiedEmployeeThenCheckInOnNextVisit()
         Dim emp As EmployeeRecord = Setup()
+        ' A qualification without its date qualified still counts until it expires.
+        SysMgr.DBMgr.DA.ExecuteNonQuery("Update EmployeeQualXRef Set DateQualified = Null Where QualID = 1")
         Using f As New frmCheckInOut
             f.Show()
             f.cboCheckedOutFor.SelectedItem = "Training"
@@ -128,5 +130,20 @@ Public Class CheckoutTests
         Assert.Equal({Rifle, Radio, "E0040100000000FF"}, tags)
         Dim n As Integer
         Assert.InRange(SysMgr.DecodeInventoryID(id, n), saved.AddMilliseconds(-saved.Millisecond), Now)
+    End Sub
+
+    <Fact>
+    Public Sub InventoryIDKeepsItsDateInOtherCultures()
+        TestEnv.NewWorkFolder()
+        Dim Saved As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Dim n As Integer
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+            Assert.Equal(#3/25/2024 2:05:06 PM#, SysMgr.DecodeInventoryID("2024032514050612312345", n))
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("th-TH")
+            Assert.InRange(SysMgr.DecodeInventoryID(SysMgr.EncodeInventoryID(), n), Now.AddMinutes(-1), Now)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Saved
+        End Try
     End Sub
 End Class
