@@ -1,4 +1,4 @@
-' Job 3, assets in Tag Initialization: frmEditAsset, frmTagAssociation and frmReadTag driven through
+' Assets in Tag Initialization: frmEditAsset, frmTagAssociation and frmReadTag driven through
 ' their controls with the S002 field Com2, SystemManager.SaveAsset, and the L400 paths of
 ' SystemManager with the field 127.0.0.1.
 Public Class AssetsTests

@@ -1,4 +1,4 @@
-' Jobs 4 and 5, Inventory and Check In / Check Out: frmInventory and frmCheckInOut take tag reads
+' Inventory and Check In / Check Out: frmInventory and frmCheckInOut take tag reads
 ' from SysMgr.TagRead as the program's reader delivers them.
 Public Class CheckoutTests
     Friend Const Badge As String = "E0040100000000B1"

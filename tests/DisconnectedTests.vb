@@ -1,4 +1,4 @@
-' Job 9, working disconnected: Work Disconnected copies the main database into the mobile file,
+' Working disconnected: Work Disconnected copies the main database into the mobile file,
 ' the work goes to the mobile file, Sync Remote Data brings it back, and the start asks about
 ' records to transfer; through the DBManager calls frmStartUp and the forms make.
 Public Class DisconnectedTests

@@ -1,4 +1,4 @@
-' Jobs 3 (employees in Tag Initialization) and 7 (Create Duplicate Badge): frmEditEmployee and
+' Employees in Tag Initialization and Create Duplicate Badge: frmEditEmployee and
 ' frmDuplicateBadge driven through their controls with badges in the S002's field (Com2), and the
 ' delete frmTagAssociation makes.
 Public Class EmployeeTests

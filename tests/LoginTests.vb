@@ -1,4 +1,4 @@
-' Job 1, start and log in: frmLogin logs in through UserSecurity as frmStartUp_Load uses it.
+' Start and log in: frmLogin logs in through UserSecurity as frmStartUp_Load uses it.
 Public Class LoginTests
 
     Private Shared Function LogIn(ByVal UserID As String, ByVal Password As String) As User

@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-' Jobs 6 and 8, reports and Sync HandHeld: each report form's Load writes its HTML file in the
+' Reports and Sync HandHeld: each report form's Load writes its HTML file in the
 ' temp folder; SynchHandheld (what the Sync HandHeld button runs) exports to and loads from the
 ' HandHeld folder. Message boxes are closed by TestEnv.WithoutMessageBoxes.
 Public Class ReportsTests

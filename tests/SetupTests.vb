@@ -1,4 +1,4 @@
-' Job 2, Setup: frmSetup's settings and lists through its controls, and the backup behind it.
+' Setup: frmSetup's settings and lists through its controls, and the backup behind it.
 Public Class SetupTests
 
     <Fact>
