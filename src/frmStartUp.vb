@@ -389,9 +389,9 @@ Public Class frmStartUp
                             ' handheld has to read dates in that same short pattern.
                             qe.InnerText = q.ExpirationDate.ToShortDateString
                             qnode.AppendChild(qe)
-                            Dim qdqd As Xml.XmlElement = xmlDoc.CreateElement("DateQualified")
-                            qdqd.InnerText = q.DateQualified.ToShortDateString
-                            qnode.AppendChild(qdqd)
+                            Dim qdate As Xml.XmlElement = xmlDoc.CreateElement("DateQualified")
+                            qdate.InnerText = q.DateQualified.ToShortDateString
+                            qnode.AppendChild(qdate)
                             pnd.AppendChild(qnode)
                         Next
                     End If

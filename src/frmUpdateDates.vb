@@ -15,9 +15,9 @@ Public Class frmUpdateDates
     ''' Sets SysMgr. The parameterless constructor leaves it Nothing, and loading the list then
     ''' fails.
     ''' </summary>
-    Public Sub New(ByVal SysMys As SystemManager)
+    Public Sub New(ByVal SysManager As SystemManager)
         InitializeComponent()
-        SysMgr = SysMys
+        SysMgr = SysManager
     End Sub
 
 
