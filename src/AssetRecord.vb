@@ -95,7 +95,7 @@ Public Class AssetRecord
             End If
             If Not Items(5) Is Nothing Then
                 'User ID
-                CurrentUserID = Items(5).ToString
+                CurrentUserID = Items(5)
             End If
             If Not Items(6) Is Nothing Then
                 'misc notes

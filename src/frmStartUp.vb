@@ -682,7 +682,7 @@ Public Class frmStartUp
     ''' message and the function returns Nothing.
     ''' </summary>
     Private Function LoadAssetsFromXML(ByVal FileName As String) As List(Of AssetRecord)
-        Dim OurExecutingFolder As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location).ToLower.ToString
+        Dim OurExecutingFolder As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location).ToLower
         Dim xmlDoc As New Xml.XmlDocument
         xmlDoc.XmlResolver = Nothing
         Dim startNode As Xml.XmlElement = Nothing
@@ -706,7 +706,7 @@ Public Class frmStartUp
     ''' returns Nothing.
     ''' </summary>
     Private Function LoadEmployeesFromXML(ByVal FileName As String) As List(Of EmployeeRecord)
-        Dim OurExecutingFolder As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location).ToLower.ToString
+        Dim OurExecutingFolder As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location).ToLower
         Dim xmlDoc As New Xml.XmlDocument
         xmlDoc.XmlResolver = Nothing
         Dim startNode As Xml.XmlElement = Nothing

@@ -227,7 +227,7 @@ Public Class frmTagAssociation
             If lvAssets.SelectedItems.Count = 1 Then
                 ' The current asset is taken from the selected row again so the delete uses that
                 ' row's AssetID.
-                Globals.SysMgr.CurrentAsset = CType(lvAssets.SelectedItems(0), ListViewItem).Tag
+                Globals.SysMgr.CurrentAsset = lvAssets.SelectedItems(0).Tag
 
                 If Globals.SysMgr.DBMgr.DeleteAssetByID(Globals.SysMgr.CurrentAsset.AssetID) Then
                     LoadAssets()
@@ -246,7 +246,7 @@ Public Class frmTagAssociation
         If lvAssets.SelectedItems.Count = 1 Then
             ' With zero or several rows selected, CurrentAsset keeps its previous value, so it can
             ' refer to a row that is no longer selected.
-            Globals.SysMgr.CurrentAsset = CType(lvAssets.SelectedItems(0), ListViewItem).Tag
+            Globals.SysMgr.CurrentAsset = lvAssets.SelectedItems(0).Tag
         Else
 
         End If
@@ -311,7 +311,7 @@ Public Class frmTagAssociation
             If lvEmployees.SelectedItems.Count = 1 Then
                 ' The current employee is taken from the selected row again so the delete uses
                 ' that row's DB_ID.
-                Globals.SysMgr.CurrentEmployee = CType(lvEmployees.SelectedItems(0), ListViewItem).Tag
+                Globals.SysMgr.CurrentEmployee = lvEmployees.SelectedItems(0).Tag
 
                 If Globals.SysMgr.DBMgr.DeleteEmployeeById(Globals.SysMgr.CurrentEmployee.DB_ID) Then
                     LoadEmployees()
@@ -354,7 +354,7 @@ Public Class frmTagAssociation
 
         Try
             If lvEmployees.SelectedItems.Count = 1 Then
-                Globals.SysMgr.CurrentEmployee = CType(lvEmployees.SelectedItems(0), ListViewItem).Tag
+                Globals.SysMgr.CurrentEmployee = lvEmployees.SelectedItems(0).Tag
             End If
 
         Catch ex As Exception
