@@ -279,14 +279,12 @@ Public Class AssetRecord
     ''' <remarks></remarks>
     Public ReadOnly Property TagString() As String
         Get
-            Dim strAsset As String = ""
             Dim Sep As String = Chr(3)
             ' The field order must match the tag-text constructor, which reads positions 0 to
             ' 6. Cleaning and test fire dates are written as short dates, but the inspection
             ' date converts with its time part. A Misc note containing Chr(3) would add fields
             ' after position 6, which the reader ignores.
-            strAsset = SerialNumber & Sep & AssetID & Sep & CleaningDate.ToShortDateString & Sep & TestFireDate.ToShortDateString & Sep & InspectionDate & Sep & CurrentUserID & Sep & Misc
-            Return strAsset
+            Return SerialNumber & Sep & AssetID & Sep & CleaningDate.ToShortDateString & Sep & TestFireDate.ToShortDateString & Sep & InspectionDate & Sep & CurrentUserID & Sep & Misc
         End Get
     End Property
 End Class

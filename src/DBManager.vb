@@ -528,7 +528,7 @@ Public Class DBManager
                 ' When asked, this marks every row of the main table as transferred, not only the
                 ' rows just copied.
                 sSQL = "Update " & TableName & " Set RowTransferred = 1"
-                Dim i As Integer = DB.DA.ExecuteNonQuery(sSQL)
+                DB.DA.ExecuteNonQuery(sSQL)
             End If
 
             Return True
@@ -935,8 +935,7 @@ Public Class DBManager
                                   StringToInsertValue(AssRec.Misc, 100, True), StringToInsertValue(AssRec.CheckedOutFor, 50, True), DateToInsertValue(AssRec.InspectionDate), _
                                   StringToInsertValue(AssRec.Shift, 50, True), StringToInsertValue(AssRec.CheckedOutLocation, 50, True))
 
-            Dim j As Integer = DA.ExecuteNonQuery(sqlcmd)
-            If j = 1 Then
+            If DA.ExecuteNonQuery(sqlcmd) = 1 Then
                 Return True
             Else
                 Return False

@@ -447,7 +447,6 @@ Public Class SystemManager
         End Try
     End Sub
     Public Function EncodeInventoryID() As String
-        Dim ID As String = ""
         ' One generator for every call: generators made in the same tick share a seed.
         Static RND As New Random()
         ' Random.Next excludes its upper bound, so the suffix is always 5 digits, from 10000 to
@@ -455,8 +454,7 @@ Public Class SystemManager
         Dim RandomNumber As Integer = RND.Next(10000, 99999)
         ' The result is 22 digits: a 17-digit timestamp down to milliseconds, followed by the
         ' 5-digit suffix.
-        ID = Now.ToString("yyyyMMddHHmmssfff", Globalization.CultureInfo.InvariantCulture) & RandomNumber.ToString()
-        Return ID
+        Return Now.ToString("yyyyMMddHHmmssfff", Globalization.CultureInfo.InvariantCulture) & RandomNumber.ToString()
     End Function
     Public Function DecodeInventoryID(ByVal InventoryID As String, ByRef INVNumber As Integer) As Date
         ' Characters from index 17 onward are the random suffix.

@@ -130,8 +130,7 @@ Public Class frmEditAsset
         Dim LI As ListViewItem = Nothing
         Try
 
-            Dim lstQuals As List(Of QualificationDefinition) = SysMgr.DBMgr.GetAllQualificationDefinitions
-            For Each AQ As QualificationDefinition In lstQuals
+            For Each AQ As QualificationDefinition In SysMgr.DBMgr.GetAllQualificationDefinitions
                 LI = New ListViewItem(AQ.Description)
                 ' The checked items' Tag values become the AssetQualification IDs on save.
                 LI.Tag = AQ.QualID

@@ -27,10 +27,7 @@ Public Class frmLocationReport
 
     Private Sub LoadAllLocations()
         Try
-            Dim AllLocations As List(Of String)
-            AllLocations = Globals.SysMgr.DBMgr.GetAllLocations
-
-            For Each Loc As String In AllLocations
+            For Each Loc As String In Globals.SysMgr.DBMgr.GetAllLocations
                 ' Blank locations are not offered in the list.
                 If Loc <> "" Then
                     cboLocations.Items.Add(Loc)

@@ -467,8 +467,7 @@ Public Class frmStartUp
                 ' DeskTopDirectory already ends in a backslash here because SendToFile added one
                 ' earlier in this run.
                 Dim NewQualsFileName As String = DeskTopDirectory & "NewUserQuals.XML"
-                Dim AllFiles As List(Of String) = mAsyncManager.ListHHFiles
-                For Each s As String In AllFiles
+                For Each s As String In mAsyncManager.ListHHFiles
                     ' ToUpper makes the name match case-insensitive. Each file is deleted from the
                     ' handheld after it is copied, so it is pulled only once.
                     If s.ToUpper = "NEWUSERQUALS.XML" Then
@@ -612,8 +611,7 @@ Public Class frmStartUp
     End Function
 
     Public Function SendToFile(ByVal FileName As String, ByVal Data As String) As String
-        Dim s As String = SendToFile(FileName, Data, False)
-        Return s
+        Return SendToFile(FileName, Data, False)
     End Function
 
     Private Function LoadNewQualifications(ByVal FileName As String) As Boolean
