@@ -409,11 +409,11 @@ Public Class frmEditAsset
                 If Not TagRecord Is Nothing Then
 
                     If TagRecord.SerialNumber <> FoundRecord.SerialNumber Then
-                        strDescription = "Tag serial number (" & TagRecord.SerialNumber & ") does not match database serial number " & FoundRecord.SerialNumber & Chr(13) & Chr(10)
+                        strDescription = "Tag serial number (" & TagRecord.SerialNumber & ") does not match database serial number " & FoundRecord.SerialNumber & vbCrLf
                     End If
 
                     If TagRecord.CleaningDate <> FoundRecord.CleaningDate.Date Then
-                        strDescription = strDescription & "Tag cleaning date (" & TagRecord.CleaningDate.ToShortDateString & ") does not match database cleaning date " & FoundRecord.CleaningDate.ToShortDateString & Chr(13) & Chr(10)
+                        strDescription = strDescription & "Tag cleaning date (" & TagRecord.CleaningDate.ToShortDateString & ") does not match database cleaning date " & FoundRecord.CleaningDate.ToShortDateString & vbCrLf
                     End If
 
                     If TagRecord.TestFireDate <> FoundRecord.TestFireDate.Date Then
